@@ -125,6 +125,7 @@ Partial Class FormInterviewerID
         '
         'btnOK
         '
+        Me.btnOK.Font = New System.Drawing.Font("Tahoma", 8.0!, System.Drawing.FontStyle.Regular)
         Me.btnOK.Location = New System.Drawing.Point(146, 168)
         Me.btnOK.Size = New System.Drawing.Size(38, 20)
         Me.btnOK.Text = "OK"

@@ -30,14 +30,19 @@ Public Class FormQuesDisplay
         'Add any initialization after the InitializeComponent() call
     End Sub
 
+    Private LaidOut As Boolean
+
     Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
     End Sub
     ''' <summary>
-    ''' Layout runs on every paint: the question label, the grid sizes for kind 3 questions, and the
+    ''' Layout runs on the first paint: the question label, the grid sizes for kind 3 questions, and the
     ''' input handlers.
     ''' </summary>
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
+        ' The page is laid out once; the controls it adds draw themselves after that.
+        If LaidOut Then Exit Sub
+        LaidOut = True
         Dim ACellLeft(), ACell() As Integer
         Dim LabelWidth, MeansLeft, ColumnLine, TopAnswer As Integer
         Dim Meanwidth, i, j, a2, Shift, a, Number As Integer

@@ -335,6 +335,7 @@ Module QuesDisplay
 
                 System.Windows.Forms.Cursor.Current = Cursors.Default
                 QuestionPage(QuestionNo).Show()
+                QuestionPage(QuestionNo).BringToFront()
             End If
 
         Catch ex As Exception

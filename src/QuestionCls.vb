@@ -115,6 +115,7 @@ End Class
 ''' Field order must stay hProcess, hThread, process ID, thread ID to match what CreateProcess
 ''' fills; IntPtr matches the 32-bit DWORD on the device.
 ''' </summary>
+<System.Runtime.InteropServices.StructLayout(System.Runtime.InteropServices.LayoutKind.Sequential)>
 Public Class ProcessInfo
     Public hProcess As IntPtr
     Public hThread As IntPtr

@@ -1,0 +1,12 @@
+''' <summary>
+''' Question kinds as numbered in the question file's Kind element.
+''' </summary>
+Public Class CalClass
+    Public Enum QuestionKind
+        SingleQMultiResponse = 1
+        MultiQAsingleOrMResponses = 3
+        MultiQResponses = 4
+        MultiQSMResponses = 5
+        NumericQuestion = 7
+    End Enum
+End Class
