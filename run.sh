@@ -3,7 +3,7 @@
 # installer did) and starts it on $DISPLAY, or on a virtual display when there is none.
 set -e
 here=$(cd "$(dirname "$0")" && pwd)
-dotnet build "$here/src/TSSPDA.vbproj" -c Release -o "$here/out" -nologo -v q
+dotnet build "$here/src/TSSPDA.vbproj" -c Release -o "$here/out" -nologo -v q -clp:ErrorsOnly
 install="/Program Files/The Survey System PDA"
 mkdir -p "$install"
 for f in "$here"/samples/*; do

@@ -298,7 +298,7 @@ Module CheckAnswer
                         'take out the existing \r\n char because when it's being read when InfoPATH,
                         'showed two CR
                         Dim strSaveData As String = GlobalPDATSS.AnswerText(QuestionNo).Text.Replace(Microsoft.VisualBasic.ChrW(13) & Microsoft.VisualBasic.ChrW(10) & Microsoft.VisualBasic.ChrW(13) & Microsoft.VisualBasic.ChrW(10), " ")
-                        strSaveData = strSaveData.Replace(Microsoft.VisualBasic.ChrW(13) & Microsoft.VisualBasic.ChrW(10), " ")
+                        strSaveData = strSaveData.Replace(Microsoft.VisualBasic.ChrW(13) & Microsoft.VisualBasic.ChrW(10), " ").Replace(Microsoft.VisualBasic.ChrW(10), " ")
                         'add spaces at the end of the string and end up with the the length that's equals to
                         'number of digit
                         Mid(GlobalPDATSS.DataString(GlobalPDATSS.DataNo), GlobalPDATSS.Question(QuestionNo).StartColumn, CInt(GlobalPDATSS.Question(QuestionNo).NumberOfDigits)) = strSaveData & New String(" "c, GlobalPDATSS.Question(QuestionNo).NumberOfDigits - strSaveData.Length)

@@ -116,7 +116,7 @@ Partial Public Class formMain
             OpenFileDialog1.InitialDirectory = "TSS"
             fileExplorer = OpenFileDialog1.ShowDialog()
             If (fileExplorer = DialogResult.OK) Then
-                FileDir = OpenFileDialog1.FileName
+                FileDir = OpenFileDialog1.FileName.Replace("/", "\")
                 ' Splits the chosen path at its last backslash. For example, "\My
                 ' Documents\TSS\surveyQin.xml" gives FileName "surveyQin.xml" and, after the next
                 ' line, FileDir "\My Documents\TSS\" with its trailing backslash kept.
@@ -232,7 +232,7 @@ Partial Public Class formMain
             If (fileExplorer = DialogResult.OK) Then
 
 
-                DataName = SaveFileDialog1.FileName
+                DataName = SaveFileDialog1.FileName.Replace("/", "\")
 
                 ' Any dot in the path without a ".dap" ending is refused. EndsWith is
                 ' case-sensitive, so ".DAP" is refused too.
