@@ -39,6 +39,41 @@ Module Ui
         Return Folder & name
     End Function
 
+    ''' <summary>
+    ''' Copies the sample question file to name.xml with each pair of texts replaced, beside an
+    ''' empty name.dap and no logic file, and returns the path without extension.
+    ''' </summary>
+    Function Sample(ByVal name As String, ByVal ParamArray replace() As String) As String
+        Dim text As String = File.ReadAllText("sample.xml")
+        For i As Integer = 0 To replace.Length - 1 Step 2
+            text = text.Replace(replace(i), replace(i + 1))
+        Next
+        Directory.CreateDirectory(Folder)
+        File.WriteAllText(Folder & name & ".xml", text)
+        File.WriteAllText(Folder & name & ".dap", "")
+        File.Delete(Folder & name & "Qin.xml")
+        Return Folder & name
+    End Function
+
+    ''' <summary>Presses a menu item or button as a user does, closing any message it shows.</summary>
+    Sub Press(ByVal item As Object)
+        Run(Sub() item.PerformClick())
+    End Sub
+
+    ''' <summary>Presses -> on the page on screen.</summary>
+    Sub NextPage()
+        Press(Page().mnuN)
+    End Sub
+
+    ''' <summary>Types a path into an open file dialog and presses its Open or Save button.</summary>
+    Sub Pick(ByVal dialog As FileDialog, ByVal path As String)
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Dim form = CType(GetType(CommonDialog).GetField("form", flags).GetValue(dialog), Form)
+        If form Is Nothing OrElse Not form.Visible Then Return
+        CType(GetType(FileDialog).GetField("fileNameComboBox", flags).GetValue(dialog), ComboBox).Text = path
+        CType(GetType(FileDialog).GetField("openSaveButton", flags).GetValue(dialog), Button).PerformClick()
+    End Sub
+
     ''' <summary>Starts an interview on the question and data files as the Start button does.</summary>
     Sub StartInterview(ByVal que As String, ByVal data As String, Optional ByVal id As String = "T1")
         Messages.Clear()
@@ -62,5 +97,8 @@ Module Ui
             f.Dispose()
         Next
         Messages.Clear()
+        FormStart = Nothing
+        FormF = Nothing
+        InterviewerIDF = Nothing
     End Sub
 End Module
