@@ -38,7 +38,7 @@ Public Class QuestionPageTests
         SubQAnswerText(5, 1).Text = "3"
         SubQAnswerText(5, 2).Text = "2"
         NextPage()
-        AnswerText(6).Text = "a" & vbCrLf & "b"
+        AnswerText(6).Text = "a" & vbLf & "b"
         NextPage()
         NextPage()
         Assert.True(FormF.Visible)
