@@ -902,7 +902,8 @@ Module InterviewLogic
                             If MethoCollection.evaluate(logicipart(0)) > MethoCollection.evaluate(logicipart(1)) Then
                                 f = True
                             End If
-                            If InStr(storedAnswer, "<") <> 0 Then
+                        End If
+                        If InStr(storedAnswer, "<") <> 0 Then
                                 logicipart = Split(storedAnswer, "<")
                                 If MethoCollection.evaluate(logicipart(0)) < MethoCollection.evaluate(logicipart(1)) Then
                                     f = True
@@ -915,7 +916,6 @@ Module InterviewLogic
                                     f = True
                                 End If
                             End If
-                        End If
                     Else
                         ' With no comparison sign, the formula's value is used as the flag
                         ' checked against the answer of question R2, or of part R3 for matrix
