@@ -152,7 +152,7 @@ Module CheckAnswer
                         Dim strSRBtnAnsModify As String = strSRBtnAns.Replace(",", "")
                         ' For example, with 2 digits and 1 response, a chosen value 3 is written
                         ' as " 3".
-                        Mid(GlobalPDATSS.DataString(GlobalPDATSS.DataNo), GlobalPDATSS.Question(QuestionNo).SubQuestion(i).SubStartColumn) = strSRBtnAnsModify & New String(" "c, GlobalPDATSS.Question(QuestionNo).NumberOfDigits - strSRBtnAnsModify.Length) & New String(" "c, (CInt(GlobalPDATSS.Question(QuestionNo).NumberOfDigits * GlobalPDATSS.Question(QuestionNo).NumberOfResponses)) - strSRBtnAnsModify.Length)
+                        Mid(GlobalPDATSS.DataString(GlobalPDATSS.DataNo), GlobalPDATSS.Question(QuestionNo).SubQuestion(i).SubStartColumn) = strSRBtnAnsModify & New String(" "c, (CInt(GlobalPDATSS.Question(QuestionNo).NumberOfDigits * GlobalPDATSS.Question(QuestionNo).NumberOfResponses)) - strSRBtnAnsModify.Length)
                         If CInt(GlobalPDATSS.Question(QuestionNo).SubQuestion(i).SubStartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits) > GlobalPDATSS.CurrentHighestCol Then GlobalPDATSS.CurrentHighestCol = GlobalPDATSS.Question(QuestionNo).SubQuestion(i).SubStartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits
 
                     Next i

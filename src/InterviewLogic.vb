@@ -904,18 +904,18 @@ Module InterviewLogic
                             End If
                         End If
                         If InStr(storedAnswer, "<") <> 0 Then
-                                logicipart = Split(storedAnswer, "<")
-                                If MethoCollection.evaluate(logicipart(0)) < MethoCollection.evaluate(logicipart(1)) Then
-                                    f = True
-                                End If
+                            logicipart = Split(storedAnswer, "<")
+                            If MethoCollection.evaluate(logicipart(0)) < MethoCollection.evaluate(logicipart(1)) Then
+                                f = True
                             End If
+                        End If
 
-                            If InStr(storedAnswer, "=") <> 0 Then
-                                logicipart = Split(storedAnswer, "=")
-                                If MethoCollection.evaluate(logicipart(0)) = MethoCollection.evaluate(logicipart(1)) Then
-                                    f = True
-                                End If
+                        If InStr(storedAnswer, "=") <> 0 Then
+                            logicipart = Split(storedAnswer, "=")
+                            If MethoCollection.evaluate(logicipart(0)) = MethoCollection.evaluate(logicipart(1)) Then
+                                f = True
                             End If
+                        End If
                     Else
                         ' With no comparison sign, the formula's value is used as the flag
                         ' checked against the answer of question R2, or of part R3 for matrix

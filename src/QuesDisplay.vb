@@ -154,8 +154,7 @@ Module QuesDisplay
                             Else
                                 Do While SubAnswer <> ""
                                     SubAnswerNo = CType(SubAnswer.Substring(0, Question(questionNo).NumberOfDigits).Trim, Integer)
-                                    SubQRadioBtn(questionNo, SubAnswerNo).Checked = True
-                                    SubAnswer = SubAnswer.Substring(Question(questionNo).NumberOfDigits - 1)
+                                    SubAnswer = SubAnswer.Substring(Question(questionNo).NumberOfDigits)
                                     For AnsnNo = 1 To Question(questionNo).NumberOfColumn
                                         If Column(AnsnNo).ColumnValue = SubAnswerNo Then
                                             AGCCheckBox(questionNo, SubQNo, AnsnNo).Checked = True

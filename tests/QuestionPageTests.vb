@@ -105,6 +105,32 @@ Public Class QuestionPageTests
     End Sub
 
     <Fact>
+    Public Sub AGridOfCheckBoxesIsStoredAndRestoredWhenItsPageIsRebuilt()
+        Dim name = Sample("grid", "<NumberOfSubQuestions>2</NumberOfSubQuestions>" & vbLf & "    <NumberOfResponses>1</NumberOfResponses>" & vbLf & "    <NumberOfDigits>1</NumberOfDigits>" & vbLf & "    <StartColumn>9</StartColumn>",
+                          "<NumberOfSubQuestions>1</NumberOfSubQuestions>" & vbLf & "    <NumberOfResponses>2</NumberOfResponses>" & vbLf & "    <NumberOfDigits>1</NumberOfDigits>" & vbLf & "    <StartColumn>9</StartColumn>",
+                          "<SubQuestion><SubID>2</SubID><SubQuestionText>Comfort</SubQuestionText><SubStartColumn>10</SubStartColumn></SubQuestion>", "")
+        StartInterview(name & ".xml", name & ".dap")
+        SubQRadioBtn(1, 1).Checked = True
+        NextPage()
+        SubQCheckBox(2, 2).Checked = True
+        NextPage()
+        AGCCheckBox(3, 1, 1).Checked = True
+        AGCCheckBox(3, 1, 3).Checked = True
+        NextPage()
+        Assert.Equal("13", Mid(DataString(DataNo), 9, 2))
+        AnswerText(4).Text = "5"
+        For i = 1 To 4
+            NextPage()
+        Next
+        Assert.Equal(PageStatus.Del, ShowFlag(3))
+        For i = 1 To 4
+            Press(Page().mnuP)
+        Next
+        Assert.Equal(3, ShowNo(ShowNoIndex))
+        Assert.True(AGCCheckBox(3, 1, 1).Checked And AGCCheckBox(3, 1, 3).Checked And Not AGCCheckBox(3, 1, 2).Checked)
+    End Sub
+
+    <Fact>
     Public Sub AutoNextMovesOnOnceTheAnswerIsComplete()
         Dim name = Sample("auto", "<AutoNext>0</AutoNext>", "<AutoNext>1</AutoNext>")
         StartInterview(name & ".xml", name & ".dap")
