@@ -208,9 +208,9 @@ Module CheckAnswer
                         If Not MethoCollection.CompareAnswer(strAns, GlobalPDATSS.Answer(QuestionNo, 1)) Then
                             If GlobalPDATSS.Answer(QuestionNo, 1) <> "" Then GlobalPDATSS.Question(QuestionNo).QuestionChanged = 999.99
                             GlobalPDATSS.Answer(QuestionNo, 1) = strAns
-                        Else
+                        ElseIf GlobalPDATSS.Question(QuestionNo).QuestionChanged <> -9999.99 Then
                             ' Only this single-field numeric path resets QuestionChanged when the
-                            ' answer is unchanged. The other kinds only ever set it.
+                            ' answer is unchanged; a page marked for rebuilding keeps its mark.
                             GlobalPDATSS.Question(QuestionNo).QuestionChanged = Nothing
                         End If
 

@@ -605,6 +605,7 @@ Public Class FormQuesDisplay
     Public Sub mnuExit_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuExit.Click
         'write the data to server
         Try
+            timeFinish = TimeOfDay
             ' With a connection the data goes to the server; otherwise it is written to the data
             ' file.
             If Connect Then

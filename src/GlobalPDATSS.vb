@@ -92,6 +92,7 @@ Module GlobalPDATSS
         ' One reader is reused for every file opened below, so the Catch can close whichever one
         ' was left open.
         Dim sr As StreamReader = Nothing
+        Randomize()
         Try
             If Not Directory.Exists("\My Documents\TSS") Then
                 Directory.CreateDirectory("\My Documents\TSS")
@@ -300,6 +301,8 @@ Module GlobalPDATSS
                 FontNotFoundMsg = False
                 NextAnswerNo = 1
                 FileInfo = ReadXMLFile.ReadFileInfo(QueName)
+                ' ReadFileInfo has already shown its message and closed the forms.
+                If FileInfo Is Nothing Then Exit Sub
 
                 If FileInfo.URL Is Nothing Then
                     Connect = False
@@ -432,6 +435,9 @@ Module GlobalPDATSS
             If QinExists = True Then
                 QuestionStepBefore = InterviewLogic.LogicBeforeIntSet(ShowNo(ShowNoIndex))
                 ShowNo(ShowNoIndex) = QuestionStepBefore
+                If Question(ShowNo(ShowNoIndex)).QuestionChanged = 999.99 Or Question(ShowNo(ShowNoIndex)).QuestionChanged = -9999.99 Then
+                    Question(ShowNo(ShowNoIndex)) = MethoCollection.CloneQuestion(QuestionOrig(ShowNo(ShowNoIndex)))
+                End If
                 InterviewLogic.QuestionPrepareSet(ShowNo(ShowNoIndex))
             End If
 

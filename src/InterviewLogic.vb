@@ -415,8 +415,8 @@ Module InterviewLogic
             GlobalPDATSS.BeginRandom = questionNO
             GlobalPDATSS.MaxRandom = questionLogic.R1
 
-            ' Trailing questions that do not fill a whole page get no page. For example, 7
-            ' questions with R2 = 2 give 3 pages, and the seventh slot of pageOrder keeps 0.
+            ' Trailing questions that do not fill a whole page get no page and keep their own
+            ' slots at the end of the block. For example, 7 questions with R2 = 2 give 3 pages.
             numberOfPage = Math.Floor((questionLogic.R1 - GlobalPDATSS.BeginRandom + 1) / questionLogic.R2)
 
             Dim ranPage As Integer() = MethoCollection.RandomAnswers(1, numberOfPage)
@@ -432,6 +432,10 @@ Module InterviewLogic
                     pageOrder(page * questionLogic.R2 + j - 1) = ranPage(page) * questionLogic.R2 - questionLogic.R2 + (j - 1) Mod questionLogic.R2
                 Next
 
+            Next
+
+            For j = numberOfPage * questionLogic.R2 To questionLogic.R1 - questionNO
+                pageOrder(j) = j
             Next
 
             ReDim rand(pageOrder.GetLength(0) - 1)
@@ -699,7 +703,7 @@ Module InterviewLogic
                                     ' fewer than R3 answers were chosen, the placeholder is
                                     ' removed and nothing is inserted.
                                     If i = questionLogic.R3 - 1 Then
-                                        subType = GlobalPDATSS.Question(questionLogic.R1).SubQuestion(answerNoFilter(i)).SubQuestionText.Trim
+                                        subType = GlobalPDATSS.QuestionOrig(questionLogic.R1).SubQuestion(answerNoFilter(i)).SubQuestionText.Trim
                                         GlobalPDATSS.Question(questionNO).QuestionText = GlobalPDATSS.Question(questionNO).QuestionText.Insert(key1, subType)
                                     End If
                                 Next
@@ -713,7 +717,7 @@ Module InterviewLogic
 
                                     For i = 0 To answerNoFilter.GetLength(0) - 1
                                         If i = questionLogic.R3 - 1 Then
-                                            subType = GlobalPDATSS.Question(questionLogic.R1).SubQuestion(answerNoFilter(i)).SubQuestionText.Trim
+                                            subType = GlobalPDATSS.QuestionOrig(questionLogic.R1).SubQuestion(answerNoFilter(i)).SubQuestionText.Trim
                                             GlobalPDATSS.Question(questionNO).SubQuestion(k2).SubQuestionText = GlobalPDATSS.Question(questionNO).SubQuestion(k2).SubQuestionText.Insert(key2, subType)
                                         End If
                                     Next
@@ -784,6 +788,7 @@ Module InterviewLogic
                     For i = 1 To GlobalPDATSS.Question(questionNO).NumberOfSubQuestions - questionLogic.R1
                         GlobalPDATSS.Question(questionNO).SubQuestion(i) = [SUB](ranToCheck(i - 1))
                     Next
+                    GlobalPDATSS.Question(questionNO).QuestionChanged = -9999.99
 
                 Case 8 ''total
                     ' Sets TotalInLast, which makes LogicBoolean leave the last subquestion
@@ -1136,13 +1141,13 @@ Module InterviewLogic
 
                         Case 3, 5 ''matrix text or matrix numeric
 
-                            ' Every pair of parts is compared and blanks are ignored. CInt
-                            ' rounds, so 2.4 and 2 count as equal. One message is shown for
-                            ' each equal pair.
+                            ' Every pair of parts is compared and blanks are ignored, and a
+                            ' grid answer's leading comma is taken off. CInt rounds, so 2.4
+                            ' and 2 count as equal. One message is shown for each equal pair.
                             For tmpInt1 = 1 To GlobalPDATSS.Question(questionNO).NumberOfSubQuestions
                                 For tmpInt2 = tmpInt1 + 1 To GlobalPDATSS.Question(questionNO).NumberOfSubQuestions
                                     If Not GlobalPDATSS.Answer(questionNO, tmpInt1) = "" And Not GlobalPDATSS.Answer(questionNO, tmpInt2) = "" Then
-                                        If CInt(GlobalPDATSS.Answer(questionNO, tmpInt1)) = CInt(GlobalPDATSS.Answer(questionNO, tmpInt2)) Then
+                                        If CInt(GlobalPDATSS.Answer(questionNO, tmpInt1).TrimStart(","c)) = CInt(GlobalPDATSS.Answer(questionNO, tmpInt2).TrimStart(","c)) Then
                                             System.Windows.Forms.MessageBox.Show("Please give a different answer to each part.")
                                             bolValue = False
                                         End If

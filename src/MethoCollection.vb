@@ -65,7 +65,7 @@ Module MethoCollection
             For Each label In labels
 
                 ' Each word is measured with its trailing space and widened by 1%.
-                labelWidth(i) = CDbl(e.Graphics.MeasureString(label + " ", font).Width * 1.01)
+                labelWidth(i) = CDbl(e.Graphics.MeasureString(label + " ", font, PointF.Empty, New StringFormat(StringFormatFlags.MeasureTrailingSpaces)).Width * 1.01)
                 i = i + 1
             Next
             LableLen = 0

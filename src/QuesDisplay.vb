@@ -29,6 +29,10 @@ Module QuesDisplay
                 ShowFlag(ShowNo(ShowNoIndex - 4)) = PageStatus.Del
                 QuestionPage(ShowNo(ShowNoIndex - 4)).Dispose()
             End If
+            ' A page rebuilt for a question closes the one it replaces.
+            If Not QuestionPage(QuestionNo) Is Nothing Then
+                QuestionPage(QuestionNo).Dispose()
+            End If
             QuestionPage(QuestionNo) = New FormQuesDisplay
             QuestionPage(QuestionNo).Show()
         Catch ex As Exception
@@ -92,11 +96,9 @@ Module QuesDisplay
                             If SubAnswer <> "" Then
                                 SubAnswerNo = CType(SubAnswer, Integer)
                                 For i = 1 To Question(questionNo).NumberOfSubQuestions
-                                    ' The stored code is a position in QuestionOrig's option list.
-                                    ' Matching by trimmed text finds the same option in Question's
-                                    ' list, so the right button is checked even if the two lists
-                                    ' are ordered differently.
-                                    If Question(questionNo).SubQuestion(i).SubQuestionText.Trim = QuestionOrig(questionNo).SubQuestion(SubAnswerNo).SubQuestionText.Trim Then
+                                    ' The stored code is an option's SubID, so the right button is
+                                    ' checked even if the list is reordered or its texts piped.
+                                    If Question(questionNo).SubQuestion(i).SubID = SubAnswerNo Then
                                         ' No button exists at this index when the page was built
                                         ' with check boxes, so the check is skipped.
                                         If Not SubQRadioBtn(questionNo, i) Is Nothing Then
@@ -119,7 +121,7 @@ Module QuesDisplay
                                     SubAnswer = ""
                                 End If
                                 For i = 1 To Question(questionNo).NumberOfSubQuestions
-                                    If Question(questionNo).SubQuestion(i).SubQuestionText.Trim = QuestionOrig(questionNo).SubQuestion(SubAnswerNo).SubQuestionText.Trim Then
+                                    If Question(questionNo).SubQuestion(i).SubID = SubAnswerNo Then
                                         If Not SubQCheckBox(questionNo, i) Is Nothing Then
                                             SubQCheckBox(questionNo, i).Checked = True
                                         End If
@@ -169,15 +171,15 @@ Module QuesDisplay
                     If ShowFlag(questionNo) = PageStatus.Del Or Question(questionNo).SubQuestion(1).SubStartColumn < CurrentHighestCol Then
                         If Question(questionNo).NumberOfSubQuestions = 0 Then
                             ' A StartColumn of 0 or less means the answer is read from
-                            ' SubQuestion(1).SubStartColumn instead.
+                            ' SubQuestion(1).SubStartColumn instead. A calculated result stays.
                             If Question(questionNo).StartColumn > 0 Then
                                 SubAnswer = DataString(DataNo).Substring(Question(questionNo).StartColumn - 1, Question(questionNo).NumberOfDigits).Trim
-                                If SubAnswer <> "" Then
+                                If SubAnswer <> "" And Question(questionNo).CalResult = -9999.99 Then
                                     AnswerText(questionNo).Text = SubAnswer
                                 End If
                             Else
                                 SubAnswer = DataString(DataNo).Substring(Question(questionNo).SubQuestion(1).SubStartColumn - 1, Question(questionNo).NumberOfDigits).Trim
-                                If SubAnswer <> "" Then
+                                If SubAnswer <> "" And Question(questionNo).CalResult = -9999.99 Then
                                     AnswerText(questionNo).Text = SubAnswer
                                 End If
                             End If
@@ -195,7 +197,7 @@ Module QuesDisplay
                     Call PaintFormCase7(questionNo, queBottom)
                     If ShowFlag(questionNo) = PageStatus.Del Or Question(questionNo).StartColumn < CurrentHighestCol Then
                         SubAnswer = DataString(DataNo).Substring(Question(questionNo).StartColumn - 1, Question(questionNo).NumberOfDigits).Trim
-                        If SubAnswer <> "" Then
+                        If SubAnswer <> "" And Question(questionNo).CalResult = -9999.99 Then
                             AnswerText(questionNo).Text = SubAnswer
 
                         End If

@@ -47,7 +47,7 @@ Partial Public Class formMain
     Sub mnuOpenQue_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuOpenQue.Click
         ' The filter is kept in the hidden txtFilter, and FileFormat picks which branch of
         ' browseOpen runs.
-        txtFilter.Text = "Question files (*.XML)|*.XML"
+        txtFilter.Text = "Question files (*.XML)|*.XML;*.xml"
         FileFormat = ".xml"
         browseOpen()
     End Sub
@@ -222,7 +222,7 @@ Partial Public Class formMain
             ' The save dialog opens in the question file's folder with its name filled in. "\My
             ' Documents\TSS\survey.xml" gives the folder "\My Documents\TSS" and the name
             ' "survey.xml".
-            If Not (QueName Is Nothing) Then
+            If QueName <> "" Then
                 Dim queFileName As String = QueName.Substring(QueName.LastIndexOf("\") + 1)
                 SaveFileDialog1.InitialDirectory = QueName.Remove(QueName.LastIndexOf("\"), QueName.Length - QueName.LastIndexOf("\"))
                 SaveFileDialog1.FileName = queFileName
@@ -232,13 +232,14 @@ Partial Public Class formMain
             If (fileExplorer = DialogResult.OK) Then
 
 
-                DataName = SaveFileDialog1.FileName.Replace("/", "\")
+                Dim ChosenName As String = SaveFileDialog1.FileName.Replace("/", "\")
 
-                ' Any dot in the path without a ".dap" ending is refused. EndsWith is
-                ' case-sensitive, so ".DAP" is refused too.
-                If (InStr(DataName, ".") <> 0) And ((DataName.EndsWith(".dap") = False)) Then
+                ' Any dot in the path without a ".dap" ending is refused, and DataName keeps its
+                ' old value. EndsWith is case-sensitive, so ".DAP" is refused too.
+                If (InStr(ChosenName, ".") <> 0) And ((ChosenName.EndsWith(".dap") = False)) Then
                     MessageBox.Show("The Data File must in format .dap")
                 Else
+                    DataName = ChosenName
                     ' A name with no dot gets ".dap" added, so "run1" becomes "run1.dap".
                     If DataName.EndsWith(".dap") = False Then
                         DataName = DataName & ".dap"

@@ -92,21 +92,21 @@ Public Class LogicTests
 
     <Fact>
     Public Sub ARandomBlockShowsEachQuestionOnceAndKeepsItsOrderGoingBack()
-        Start({Choice(1, 8, "Q1", 0), Choice(2, 8, "Q2", 0), Choice(3, 8, "Q3", 0), Choice(4, 8, "Q4", 0), Choice(5, 8, "Q5", 0)},
-              Logic(2, 1, 6, "R1", "4", "R2", "1", "v2", "N"))
+        Start(Enumerable.Range(1, 7).Select(Function(q) Choice(q, 8, "Q" & q, 0)).ToArray(), Logic(2, 1, 6, "R1", "6", "R2", "2", "v2", "N"))
         Dim shown As New List(Of Integer)
-        For i = 1 To 3
+        For i = 1 To 5
             NextPage()
             shown.Add(ShowNo(ShowNoIndex))
         Next
-        Assert.Equal({2, 3, 4}, shown.OrderBy(Function(q) q))
+        Assert.Equal({2, 3, 4, 5, 6}, shown.OrderBy(Function(q) q))
+        Assert.Equal({shown(0) + 1, shown(2) + 1, 6}, {shown(1), shown(3), shown(4)})
         Press(Page().mnuP)
-        Assert.Equal(shown(1), ShowNo(ShowNoIndex))
+        Assert.Equal(shown(3), ShowNo(ShowNoIndex))
         NextPage()
-        Assert.Equal(shown(2), ShowNo(ShowNoIndex))
+        Assert.Equal(shown(4), ShowNo(ShowNoIndex))
         NextPage()
-        Assert.Equal(5, ShowNo(ShowNoIndex))
-        For i = 1 To 4
+        Assert.Equal(7, ShowNo(ShowNoIndex))
+        For i = 1 To 6
             Press(Page().mnuP)
         Next
         Assert.Equal(1, ShowNo(ShowNoIndex))
@@ -146,11 +146,12 @@ Public Class LogicTests
     End Sub
 
     <Fact>
-    Public Sub PipingPutsAnEarlierAnswerInTheText()
+    Public Sub PipingPutsAnEarlierAnswerInTheTextAgainWhenItChanges()
         Start({Choice(1, 1, "Q1", 1, "red", "blue"), Field(2, 7, "Q2"), Field(3, 5, "Q3", "x", "y"),
-               Choice(4, 8, "You chose &amp;&amp;, said &amp;&amp;, counted &amp;&amp;.", 0)},
-              Logic(4, 1, 9, "R1", "1", "R3", "1", "v2", "N"), Logic(4, 2, 9, "R1", "2", "v2", "N"), Logic(4, 3, 9, "R1", "3", "R3", "2", "v2", "N"))
-        SubQRadioBtn(1, 2).Checked = True
+               Field(4, 5, "You chose &amp;&amp;, said &amp;&amp;, counted &amp;&amp;."), Choice(5, 1, "Q5", 1, "&amp;&amp; again", "never"), Choice(6, 8, "Q6", 0)},
+              Logic(1, 1, 15, "R1", "0", "v2", "N"), Logic(4, 2, 9, "R1", "1", "R3", "1", "v2", "N"), Logic(4, 3, 9, "R1", "2", "v2", "N"),
+              Logic(4, 4, 9, "R1", "3", "R3", "2", "v2", "N"), Logic(5, 5, 9, "R1", "1", "R3", "1", "v2", "N"))
+        SubQRadioBtn(1, 1).Checked = True
         NextPage()
         AnswerText(2).Text = "hi"
         NextPage()
@@ -158,12 +159,43 @@ Public Class LogicTests
         NextPage()
         Assert.Equal("You chose blue, said hi, counted 7.", Question(4).QuestionText)
         Assert.Equal("You chose blue, said hi, counted 7.", Page().QuestionLabel.Text)
+        AnswerText(4).Text = "1"
+        NextPage()
+        Assert.Equal({"blue again", "never"}, Texts(5))
+        SubQRadioBtn(5, 1).Checked = True
+        NextPage()
+        For i = 1 To 4
+            Press(Page().mnuP)
+        Next
+        AnswerText(2).Text = "yo"
+        For i = 1 To 2
+            NextPage()
+        Next
+        Assert.Equal("You chose blue, said yo, counted 7.", Page().QuestionLabel.Text)
+        NextPage()
+        Assert.True(SubQRadioBtn(5, 1).Checked)
     End Sub
 
     <Fact>
-    Public Sub InvertedOptionsKeepTheLastFixed()
-        Start({Choice(1, 1, "Q1", 1, "a", "b", "c", "none")}, Logic(1, 1, 15, "R1", "1", "v2", "N"))
+    Public Sub InvertedOptionsKeepTheLastFixedAndTheirOrderInEveryVisit()
+        Start({Choice(1, 1, "Q1", 1, "a", "b", "c", "none"), Field(2, 5, "Q2", "work", "sleep", "play"), Choice(3, 8, "Q3", 0)},
+              Logic(1, 1, 15, "R1", "1", "v2", "N"), Logic(2, 2, 15, "R1", "0", "v2", "N"))
         Assert.Equal({"c", "b", "a", "none"}, Texts(1))
+        NextPage()
+        Assert.Equal({"play", "sleep", "work"}, Texts(2))
+        SubQAnswerText(2, 1).Text = "3"
+        SubQAnswerText(2, 2).Text = "8"
+        SubQAnswerText(2, 3).Text = "9"
+        NextPage()
+        Press(Page().mnuP)
+        Press(Page().mnuP)
+        NextPage()
+        NextPage()
+        Assert.Equal(" 9 8 3", Mid(DataString(DataNo), 10, 6))
+        NextPage()
+        Press(FormF.btnContinue)
+        Assert.Equal({"c", "b", "a", "none"}, Texts(1))
+        Assert.Single(Application.OpenForms.OfType(Of FormQuesDisplay)())
     End Sub
 
     <Fact>
@@ -190,8 +222,11 @@ Public Class LogicTests
 
     <Fact>
     Public Sub EachPartMustDifferAndAnExclusiveOptionStandsAlone()
-        Start({Field(1, 5, "Q1", "x", "y"), Choice(2, 4, "Q2", 3, "a", "b", "none"), Choice(3, 8, "Q3", 0)},
-              Logic(1, 1, 17, "v2", "N"), Logic(2, 2, 21, "R1", "3", "v2", "N"))
+        Dim grid = Choice(3, 3, "Q3", 1, "tea", "coffee").Replace("</StartColumn>", "</StartColumn><Heading>H</Heading><NumberOfColumn>2</NumberOfColumn>").
+            Replace("tea</SubQuestionText>", "tea</SubQuestionText><SubStartColumn>15</SubStartColumn>").Replace("coffee</SubQuestionText>", "coffee</SubQuestionText><SubStartColumn>16</SubStartColumn>").
+            Replace("</Question>", "<Column><ColumnID>1</ColumnID><ColumnText>1st</ColumnText><ColumnValue>1</ColumnValue></Column><Column><ColumnID>2</ColumnID><ColumnText>2nd</ColumnText><ColumnValue>2</ColumnValue></Column></Question>")
+        Start({Field(1, 5, "Q1", "x", "y"), Choice(2, 4, "Q2", 3, "a", "b", "none"), grid, Choice(4, 8, "Q4", 0)},
+              Logic(1, 1, 17, "v2", "N"), Logic(2, 2, 21, "R1", "3", "v2", "N"), Logic(3, 3, 17, "v2", "N"))
         SubQAnswerText(1, 1).Text = "4"
         SubQAnswerText(1, 2).Text = "4"
         NextPage()
@@ -202,16 +237,27 @@ Public Class LogicTests
         NextPage()
         SubQCheckBox(2, 1).Checked = False
         NextPage()
-        Assert.Equal({"Please give a different answer to each part.", "'none' can only be picked as the only choice."}, Messages)
-        Assert.Equal(3, ShowNo(ShowNoIndex))
+        AGCRadioBtn(3, 1, 1).Checked = True
+        AGCRadioBtn(3, 2, 1).Checked = True
+        NextPage()
+        AGCRadioBtn(3, 2, 2).Checked = True
+        NextPage()
+        Assert.Equal({"Please give a different answer to each part.", "'none' can only be picked as the only choice.", "Please give a different answer to each part."}, Messages)
+        Assert.Equal(4, ShowNo(ShowNoIndex))
     End Sub
 
     <Fact>
-    Public Sub ACalculationFillsInItsTargetQuestion()
-        Start({Field(1, 5, "Q1"), Field(2, 5, "Q2")}, Logic(1, 1, 11, "R3", "2", "R6", "1", "v1", "1-50", "v2", "Q*2+1"))
+    Public Sub ACalculationFillsInItsTargetQuestionAgainWhenItChanges()
+        Start({Field(1, 5, "Q1"), Field(2, 5, "Q2"), Choice(3, 8, "Q3", 0)}, Logic(1, 1, 11, "R3", "2", "R6", "1", "v1", "1-50", "v2", "Q*2+1"))
         AnswerText(1).Text = "20"
         NextPage()
         Assert.Equal("41", AnswerText(2).Text)
+        NextPage()
+        Press(Page().mnuP)
+        Press(Page().mnuP)
+        AnswerText(1).Text = "10"
+        NextPage()
+        Assert.Equal("21", AnswerText(2).Text)
     End Sub
 
     <Fact>

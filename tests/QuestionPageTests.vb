@@ -131,6 +131,19 @@ Public Class QuestionPageTests
     End Sub
 
     <Fact>
+    Public Sub AQuestionLabelIsTallEnoughForItsWrappedText()
+        Dim name = Sample("wrap", "Which of these do you use to get to work? Choose up to three.", "Which drinks do you like? Up to three.")
+        StartInterview(name & ".xml", name & ".dap")
+        SubQRadioBtn(1, 1).Checked = True
+        NextPage()
+        Dim label = Page().QuestionLabel
+        Assert.Equal("2: Which drinks do you like? Up to three.", label.Text)
+        Using g = label.CreateGraphics()
+            Assert.InRange(g.MeasureString(label.Text, label.Font, label.Width).Height, 0, label.Height)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AutoNextMovesOnOnceTheAnswerIsComplete()
         Dim name = Sample("auto", "<AutoNext>0</AutoNext>", "<AutoNext>1</AutoNext>")
         StartInterview(name & ".xml", name & ".dap")
@@ -173,9 +186,11 @@ Public Class QuestionPageTests
         FormStart = New formMain
         SubQRadioBtn(1, 3).Checked = True
         NextPage()
+        timeFinish = Nothing
         Press(Page().mnuExit)
         Assert.True(FormStart.IsDisposed)
         Assert.StartsWith("0002", File.ReadAllLines(name & ".dap")(1))
+        Assert.Matches("  0[ \d]\d$", File.ReadAllLines(name & ".dap")(1))
     End Sub
 
     <Fact>

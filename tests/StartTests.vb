@@ -27,11 +27,15 @@ Public Class StartTests
     End Sub
 
     <Fact>
-    Public Sub StartScreenShowsTheRememberedFiles()
+    Public Sub StartScreenShowsTheRememberedFilesAndSeedsRandomOrders()
         Dim que = Save("remembered.xml", File.ReadAllLines("sample.xml"))
         Dim data = Save("remembered.dap")
         Save("TSSPDACFG.txt", que, data)
+        Rnd(-1)
+        Dim unseeded = Rnd()
+        Rnd(-1)
         Assert.Equal("Question: \My Documents\TSS\remembered|Data: \My Documents\TSS\remembered|True|True", StartScreen())
+        Assert.NotEqual(unseeded, Rnd())
     End Sub
 
     <Fact>
@@ -45,7 +49,14 @@ Public Class StartTests
         Choose(FormStart.mnuOpenQue, Function() FormStart.OpenFileDialog1, "/My Documents/TSS/a question file with a long nameQin.xml")
         Assert.Equal("\My Documents\TSS\a question file with a long name.xml", QueName)
         Assert.Equal("Question: \My Documents\TSS\a question f...", FormStart.lblQue.Text)
-        Choose(FormStart.mnuOpenQue, Function() FormStart.OpenFileDialog1, "/My Documents/TSS/loneQin.xml", "/My Documents/TSS/notes.txt")
+        Dim listed As String() = {}
+        Run(Sub() FormStart.mnuOpenQue.PerformClick(), Sub()
+                                                           Dim view = CType(GetType(FileDialog).GetField("mwfFileView", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(FormStart.OpenFileDialog1), ListView)
+                                                           If listed.Length = 0 Then listed = view.Items.Cast(Of ListViewItem)().Select(Function(item) item.Text).ToArray()
+                                                           Pick(FormStart.OpenFileDialog1, "/My Documents/TSS/loneQin.xml")
+                                                       End Sub)
+        Assert.Contains("a question file with a long name.xml", listed)
+        Choose(FormStart.mnuOpenQue, Function() FormStart.OpenFileDialog1, "/My Documents/TSS/notes.txt")
         Assert.Equal({"You have selected a interview logic XML file, but the question text XML file is missing. See Help for more informaiton.",
                       "notes.txt is not a valid Question File."}, Messages)
         Assert.Equal("\My Documents\TSS\a question file with a long name.xml", QueName)
@@ -64,7 +75,7 @@ Public Class StartTests
 
     <Fact>
     Public Sub NewDataFileGetsTheDapExtension()
-        QueName = Sample("new") & ".xml"
+        QueName = ""
         File.Delete(Folder & "fresh.dap")
         FormStart = New formMain
         Choose(FormStart.mnuNewData, Function() FormStart.SaveFileDialog1, "/My Documents/TSS/fresh")
@@ -73,6 +84,7 @@ Public Class StartTests
         Assert.True(NewDataF)
         Choose(FormStart.mnuNewData, Function() FormStart.SaveFileDialog1, "/My Documents/TSS/fresh.txt")
         Assert.Equal({"The Data File must in format .dap"}, Messages)
+        Assert.Equal("\My Documents\TSS\fresh.dap", DataName)
     End Sub
 
     <Fact>
@@ -115,5 +127,6 @@ Public Class StartTests
         File.Delete(Folder & "TSSPDAERROR.txt")
         StartInterview(Folder & "absent.xml", Folder & "absent.dap")
         Assert.Matches("^Error ReadFileInfo: .+ \S+ \S+", File.ReadAllLines(Folder & "TSSPDAERROR.txt")(0))
+        Assert.Equal({"Error Reading the File Infomation. Check or recreate the Question File in The Survey System and start this program again."}, Messages)
     End Sub
 End Class
