@@ -46,6 +46,7 @@ Module MethoCollection
         Dim sText As String
         Dim label As String
         Dim labelLength, z As Integer
+        Dim withTrailingSpace As New StringFormat(StringFormatFlags.MeasureTrailingSpaces)
 
         a = text
 
@@ -65,7 +66,7 @@ Module MethoCollection
             For Each label In labels
 
                 ' Each word is measured with its trailing space and widened by 1%.
-                labelWidth(i) = CDbl(e.Graphics.MeasureString(label + " ", font, PointF.Empty, New StringFormat(StringFormatFlags.MeasureTrailingSpaces)).Width * 1.01)
+                labelWidth(i) = CDbl(e.Graphics.MeasureString(label + " ", font, PointF.Empty, withTrailingSpace).Width * 1.01)
                 i = i + 1
             Next
             LableLen = 0
