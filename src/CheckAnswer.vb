@@ -93,10 +93,10 @@ Module CheckAnswer
 
                 Case 3
 
-                    ' The clear uses QuestionOrig's sub-question count, while the loops below use
-                    ' Question's.
+                    ' A missing stored answer becomes "" for the comparison below. This uses
+                    ' QuestionOrig's sub-question count, while the loops below use Question's.
                     For j = 1 To GlobalPDATSS.QuestionOrig(QuestionNo).NumberOfSubQuestions
-                        If GlobalPDATSS.Answer(QuestionNo, j) IsNot Nothing Then GlobalPDATSS.Answer(QuestionNo, j) = ""
+                        If GlobalPDATSS.Answer(QuestionNo, j) Is Nothing Then GlobalPDATSS.Answer(QuestionNo, j) = ""
                     Next j
                     For i = 1 To GlobalPDATSS.Question(QuestionNo).NumberOfSubQuestions
                         strSRBtnAns = ""
@@ -187,14 +187,14 @@ Module CheckAnswer
                                 MessageBox.Show("The highest allowed answer is: " & GlobalPDATSS.Question(QuestionNo).SubQuestion(1).MaxValue & ".")
                                 Return False
                             End If
-                            ' The width is measured on CStr(Number), not on the typed text, so a
-                            ' minus sign or decimal point counts. For example, -1.5 takes 4
-                            ' characters.
+                            ' The width is measured on CStr(Number), which is also what is stored, so
+                            ' a minus sign or decimal point counts. For example, -1.5 takes 4
+                            ' characters, and a typed 0025 is stored as 25.
                             If Len(CStr(Number)) > GlobalPDATSS.Question(QuestionNo).NumberOfDigits Then
                                 MessageBox.Show("You can only input max " & GlobalPDATSS.Question(QuestionNo).NumberOfDigits & " digits.")
                                 Return False
                             End If
-                            strAns = GlobalPDATSS.AnswerText(QuestionNo).Text
+                            strAns = CStr(Number)
                             Dim strSaveData As String = strAns.Trim
                             ' Left-padding right-aligns the number in its field. For example, "25"
                             ' with 4 digits is stored as "  25".
@@ -240,7 +240,7 @@ Module CheckAnswer
                                 Mid(GlobalPDATSS.DataString(GlobalPDATSS.DataNo), GlobalPDATSS.Question(QuestionNo).SubQuestion(i).SubStartColumn) = New String(" "c, (GlobalPDATSS.Question(QuestionNo).NumberOfDigits))
                                 strAns = GlobalPDATSS.SubQAnswerText(QuestionNo, i).Text
                                 If CInt(GlobalPDATSS.Question(QuestionNo).SubQuestion(i).SubStartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits) > GlobalPDATSS.CurrentHighestCol Then GlobalPDATSS.CurrentHighestCol = GlobalPDATSS.Question(QuestionNo).SubQuestion(i).SubStartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits
-                                If QuestionNo = GlobalPDATSS.LastPage Then GlobalPDATSS.SurveyFinish = True
+                                If QuestionNo = GlobalPDATSS.LastPage And i = GlobalPDATSS.Question(QuestionNo).NumberOfSubQuestions + CInt(GlobalPDATSS.Question(QuestionNo).TotalInLast) Then GlobalPDATSS.SurveyFinish = True
 
                             Else
                                 Number = CDbl(GlobalPDATSS.SubQAnswerText(QuestionNo, i).Text)
@@ -253,7 +253,7 @@ Module CheckAnswer
                                     MessageBox.Show("You can only input max " & GlobalPDATSS.Question(QuestionNo).NumberOfDigits & " digits.")
                                     Return False
                                 End If
-                                strAns = GlobalPDATSS.SubQAnswerText(QuestionNo, i).Text
+                                strAns = CStr(Number)
                             End If
 
                             If Not MethoCollection.CompareAnswer(strAns, GlobalPDATSS.Answer(QuestionNo, i)) Then

@@ -113,8 +113,8 @@ Public Class FormQuesDisplay
                 ' Height is one question line height times the CalLine result for the label width.
                 QuestionlblHeight(ShowNo(ShowNoIndex)) = QFontHeight * CalLine(Temp, FontSize, LabelWidth, e)
             End If
-            QuestionLabel.Width = LabelWidth
-            QuestionLabel.Height = QuestionlblHeight(ShowNo(ShowNoIndex))
+            QuestionPage(ShowNo(ShowNoIndex)).QuestionLabel.Width = LabelWidth
+            QuestionPage(ShowNo(ShowNoIndex)).QuestionLabel.Height = QuestionlblHeight(ShowNo(ShowNoIndex))
             QuestionPage(ShowNo(ShowNoIndex)).QuestionLabel.Left = 2
             QuestionPage(ShowNo(ShowNoIndex)).QuestionLabel.Top = 0
             QuestionPage(ShowNo(ShowNoIndex)).QuestionLabel.Text = Temp
@@ -376,9 +376,9 @@ Public Class FormQuesDisplay
                 End If
                 If FileInfo.AutoNext Then
                     If (Not IsNothing(SubQAnswerText(ShowNo(ShowNoIndex), Number))) Then
-                        ' After Exit For, i equals Number, so a box filled to MaxLength moves
-                        ' focus to the next box, except from the last one.
-                        If SubQAnswerText(ShowNo(ShowNoIndex), Number).Text.Length() = CType(SubQAnswerText(ShowNo(ShowNoIndex), Number), System.Windows.Forms.TextBoxBase).MaxLength And i < Question(ShowNo(ShowNoIndex)).NumberOfSubQuestions + CInt(Question(ShowNo(ShowNoIndex)).TotalInLast) Then
+                        ' A box filled to MaxLength moves focus to the next box, except from
+                        ' the last one.
+                        If SubQAnswerText(ShowNo(ShowNoIndex), Number).Text.Length() = CType(SubQAnswerText(ShowNo(ShowNoIndex), Number), System.Windows.Forms.TextBoxBase).MaxLength And Number < Question(ShowNo(ShowNoIndex)).NumberOfSubQuestions + CInt(Question(ShowNo(ShowNoIndex)).TotalInLast) Then
                             If Not IsNothing(SubQAnswerText(ShowNo(ShowNoIndex), Number + 1)) Then
                                 SubQAnswerText(ShowNo(ShowNoIndex), Number + 1).Focus()
                             End If

@@ -405,6 +405,8 @@ Module GlobalPDATSS
             ReDim AGCRadioBtn(FileInfo.NoOfQuestions, 15, 5) '5 subquestion'
             ReDim AGCCheckBox(FileInfo.NoOfQuestions, 15, 5)
 
+            ' Each interview starts on a blank record, also in the slot an abandoned one left.
+            DataString(DataNo) = New String(" "c, FileInfo.DataLength)
             ' The record number is right-aligned in the first AnswerDig columns, and the loop
             ' below zero-fills the left. AnswerDig 4 and number 27 give "0027". A number with more
             ' digits than AnswerDig makes the start column 0 or less, so Mid throws.
@@ -435,6 +437,11 @@ Module GlobalPDATSS
             If QinExists = True Then
                 QuestionStepBefore = InterviewLogic.LogicBeforeIntSet(ShowNo(ShowNoIndex))
                 ShowNo(ShowNoIndex) = QuestionStepBefore
+                ' As in FindNext, a later question is read in before its page is built.
+                If QuestionOrig(ShowNo(ShowNoIndex)).QuestionText Is Nothing Then
+                    QuestionOrig(ShowNo(ShowNoIndex)) = ReadXMLFile.ReadQuestion(QueName, ShowNo(ShowNoIndex))
+                    Question(ShowNo(ShowNoIndex)) = MethoCollection.CloneQuestion(QuestionOrig(ShowNo(ShowNoIndex)))
+                End If
                 If Question(ShowNo(ShowNoIndex)).QuestionChanged = 999.99 Or Question(ShowNo(ShowNoIndex)).QuestionChanged = -9999.99 Then
                     Question(ShowNo(ShowNoIndex)) = MethoCollection.CloneQuestion(QuestionOrig(ShowNo(ShowNoIndex)))
                 End If
@@ -710,8 +717,7 @@ Module GlobalPDATSS
                 Dim MNewday As Date = Today
                 Dim Mtoday As String
                 Dim Mnumber As Integer
-                ' The short date is taken apart on "/" or "-". With any other separator monthA
-                ' stays Nothing and the Catch reports a write error.
+                ' The short date is taken apart on "/", "-" or ".".
                 Mtoday = MNewday.ToString("d")
 
                 If Mtoday.IndexOf("/") >= 0 Then
@@ -720,6 +726,10 @@ Module GlobalPDATSS
 
                 If Mtoday.IndexOf("-") >= 0 Then
                     monthA = Mtoday.Trim.Split("-")
+                End If
+
+                If Mtoday.IndexOf(".") >= 0 Then
+                    monthA = Mtoday.Trim.Split(".")
                 End If
                 ' Every part but the last is padded to two digits, and a four-digit year is cut to
                 ' two. M/d/yyyy becomes MM/dd/yy, which fills the 8 date columns, in the device's
@@ -756,7 +766,9 @@ Module GlobalPDATSS
                 End If
 
                 ' Duration is split into minutes and seconds: 754 seconds is stored as 12 and 34.
-                ' Each is right-aligned so it ends at DataLength - 2 and DataLength.
+                ' Each is right-aligned so it ends at DataLength - 2 and DataLength. An interview
+                ' whose start was never recorded lasted no time.
+                If timeStart = #1/1/1900# Then timeStart = timeFinish
                 Dim Mseconds As Long = DateDiff(DateInterval.Second, timeStart, timeFinish, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1)
                 Dim iSeconds As Long = Mseconds Mod 60
 
@@ -887,7 +899,7 @@ Module GlobalPDATSS
             End If
 
         Catch ex As Exception
-            Msg("Error writing error log " + ex.Message, False, True)
+            Msg("Error writing error log " + ex.Message, True, False)
         End Try
 
     End Sub

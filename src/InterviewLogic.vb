@@ -248,7 +248,7 @@ Module InterviewLogic
             ReDim numOrder(num.GetLength(0) - 1)
 
             For i = 0 To numOrder.GetLength(0) - 1
-                numOrder(i) = num(numOrder(i))
+                numOrder(i) = num(randp(i) - 1)
             Next
 
             RandomEnd = numOrder
@@ -634,10 +634,10 @@ Module InterviewLogic
                     Next
 
                     ' The last R2 subquestions of the target question are appended after the
-                    ' carried ones, unless one with the same text is already present. The
+                    ' carried ones, each unless one with the same text is already present. The
                     ' array is sized with room for them.
                     If GlobalPDATSS.Question(questionNO).NumberOfSubQuestions - GlobalPDATSS.Question(questionLogic.R1).NumberOfSubQuestions >= questionLogic.R2 Then
-                        ReDim GlobalPDATSS.Question(questionNO).SubQuestion(answerNoFilter.GetLength(0) + 1)
+                        ReDim GlobalPDATSS.Question(questionNO).SubQuestion(answerNoFilter.GetLength(0) + questionLogic.R2 + 1)
                     Else
                         ReDim GlobalPDATSS.Question(questionNO).SubQuestion(answerNoFilter.GetLength(0) + questionLogic.R2 + 1)
                     End If
@@ -649,6 +649,7 @@ Module InterviewLogic
                     ranOut = True
                     If Not questionLogic.R2 = 0 Then
                         For i = questionLogic.R2 To 1 Step -1
+                            ranOut = True
                             For k = 1 To GlobalPDATSS.Question(questionNO).SubQuestion.GetLength(0) - 1
                                 ' This index is the last index - i + 1. With R2 = 2 and a last
                                 ' index of 9, i = 2 gives 8 and i = 1 gives 9, so appended

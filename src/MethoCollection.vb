@@ -344,7 +344,7 @@ Module MethoCollection
         Dim p As Integer
         Dim result As Boolean = True
         Try
-            If tempArgument IsNot Nothing Then
+            If v1String IsNot Nothing Then
                 tempArgument = v1String
                 tempArgument = tempArgument.Trim
                 tempAns = AnswerString.Trim
@@ -559,7 +559,7 @@ Module MethoCollection
             temp = (rmax - rmin + 1) / groupSize
             Do While b <= Int((rmax - rmin + 1) / groupSize)
                 exist = True
-                rNo = (temp - 1 + 1) * Rnd() + 1
+                rNo = Int((temp - 1 + 1) * Rnd() + 1)
                 For d = 1 To b
                     If rNo = av(d) Then exist = False
                 Next d
@@ -764,6 +764,7 @@ Module MethoCollection
             ' All working state lives in module-level fields, so two calls to evaluate running at
             ' the same time would overwrite each other's state.
             Incoming = Equation
+            Ticker = 0
             i = InStr(Incoming, " ")
             While i > 0                                                        'Trim spaces
                 Incoming = Mid(Incoming, 1, i - 1) & Mid(Incoming, i + 1)

@@ -1082,7 +1082,7 @@ Module QuesDisplay
             AnswerText(questionNo).Width = 240 * (Question(questionNo).NumberOfDigits / ACharPerLine) * 1.2
             If AnswerText(questionNo).Width < 20 Then
                 AnswerText(questionNo).Width = 20
-            Else
+            ElseIf AnswerText(questionNo).Width > 236 Then
                 AnswerText(questionNo).Width = 236
             End If
         Else
@@ -1094,13 +1094,13 @@ Module QuesDisplay
             If AFontHeight < 18 And dbl = 0 Then
                 AnswerText(questionNo).Height = 20
             Else
-                AnswerText(questionNo).Height = (AFontHeight + 2) * dbl
+                AnswerText(questionNo).Height = (AFontHeight + 2) * (dbl + 1)
             End If
         Else
             If AFontHeight < 18 And dbl = 0 Then
                 AnswerText(questionNo).Height = 18
             Else
-                AnswerText(questionNo).Height = AFontHeight * dbl
+                AnswerText(questionNo).Height = AFontHeight * (dbl + 1)
             End If
         End If
         If AnswerText(questionNo).Height > 100 Then

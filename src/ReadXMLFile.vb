@@ -107,6 +107,7 @@ Module ReadXMLFile
                     QuesFileInfo.Features = Value
                 End If
             End While
+            Reader.Close()
             ReadFileInfo = QuesFileInfo
         Catch ex As Exception
             Reader.Close()
@@ -263,6 +264,7 @@ Module ReadXMLFile
                     End If
                 End If
             End While
+            Reader.Close()
             ReadQuestion = A
         Catch ex As Exception
             Msg("Error Reading Question" & i & ". Check or recreate the Question File in The Survey System and start this program again.", True, False)
@@ -305,6 +307,10 @@ Module ReadXMLFile
             While Reader.Read
                 Select Case Reader.NodeType
                     Case XmlNodeType.Element
+                        ' A text node belongs to the element just opened, so an empty
+                        ' ColumnText or ColumnValue takes no later text.
+                        PointerToText = False
+                        PointerToValue = False
                         Select Case Reader.Name
                             Case "ID"
                                 PointerToID = True
@@ -319,8 +325,6 @@ Module ReadXMLFile
                         If Reader.Name = "Column" And WritingThisColumn = True Then
                             PointerToEndColElement = True
                         End If
-                    ' An empty element such as <ColumnText/> yields no text node. Its flag stays
-                    ' raised, and the next text node anywhere in the file is taken as its value.
                     Case XmlNodeType.Text
                         If PointerToID = True Then
                             PointerToID = False
@@ -355,9 +359,11 @@ Module ReadXMLFile
                         End If
                 End Select
                 If WritingThisColumn = True And PointerToEndColElement = True Then
+                    Reader.Close()
                     Return A
                 End If
             End While
+            Reader.Close()
         Catch ex As Exception
             Msg("Error reading the Grid Column. Check or recreate the Question File in The Survey System and start this program again.", True, False)
             Msg("Error ReadSubQuestion: " & ex.Message, False, True)
@@ -512,9 +518,11 @@ Module ReadXMLFile
                         End If
                 End Select
                 If WritingThisLogic = True And PointerToEndLogicElement = True Then
+                    Reader.Close()
                     Return A
                 End If
             End While
+            Reader.Close()
         Catch ex As Exception
             Msg("Error Reading in the Logic. Check or recreate the Question File in The Survey System and start this program again.", True, False)
             Msg("Error ReadLogicByTbl: " & ex.Message, False, True)
@@ -667,9 +675,11 @@ Module ReadXMLFile
                         End If
                 End Select
                 If WritingThisLogic = True And PointerToEndLogicElement = True Then
+                    Reader.Close()
                     Return A
                 End If
             End While
+            Reader.Close()
         Catch ex As Exception
             Msg("Error Reading in the Logic. Check or recreate the Question File in The Survey System and start this program again.", True, False)
             Msg("Error ReadLogicByID: " & ex.Message, False, True)

@@ -128,7 +128,7 @@ Partial Public Class formMain
         '
         'OpenFileDialog1
         '
-        Me.OpenFileDialog1.Filter = """Question files (*.xml)|*.xml"""
+        Me.OpenFileDialog1.Filter = "Question files (*.xml)|*.xml"
         Me.OpenFileDialog1.InitialDirectory = "\My Documents\TSS"
         '
         'txtFilter
@@ -148,7 +148,7 @@ Partial Public Class formMain
         Me.txtFilterD.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular)
         Me.txtFilterD.Location = New System.Drawing.Point(16, 216)
         Me.txtFilterD.Size = New System.Drawing.Size(208, 20)
-        Me.txtFilterD.Text = """Data files (*.dap)|*.dap|All files (*.*)|*.*"""
+        Me.txtFilterD.Text = "Data files (*.dap)|*.dap|All files (*.*)|*.*"
         Me.txtFilterD.Visible = False
         '
         'btnStart

@@ -89,14 +89,13 @@ Partial Public Class formMain
 
             If File.Exists(QueName) = False Then
                 MessageBox.Show("This Question File dose not exits; please choose again.")
+                QueReady = False
             Else
                 QueReady = True
             End If
 
 
             DataReady = True
-            ' QueReady is set here but never cleared, so a flag that was already True still lets
-            ' the interview start.
             If QueReady = True And DataReady = True Then
                 QuestionnaireStart = True
                 StartQue()
@@ -121,7 +120,7 @@ Partial Public Class formMain
                 ' Documents\TSS\surveyQin.xml" gives FileName "surveyQin.xml" and, after the next
                 ' line, FileDir "\My Documents\TSS\" with its trailing backslash kept.
                 FileName = Mid(FileDir, InStrRev(FileDir, "\") + 1, Len(FileDir))
-                FileDir = FileDir.Replace(FileName, "")
+                FileDir = FileDir.Substring(0, FileDir.Length - FileName.Length)
 
                 'check whether file name has "Qin" in it
                 If InStr(FileName, "Qin", CompareMethod.Text) <> 0 Then
@@ -219,11 +218,11 @@ Partial Public Class formMain
             SaveFileDialog1.Filter = txtFilterD.Text
             Dim fileExplorer As DialogResult
 
-            ' The save dialog opens in the question file's folder with its name filled in. "\My
-            ' Documents\TSS\survey.xml" gives the folder "\My Documents\TSS" and the name
-            ' "survey.xml".
+            ' The save dialog opens in the question file's folder with its name filled in as a
+            ' data file. "\My Documents\TSS\survey.xml" gives the folder "\My Documents\TSS" and
+            ' the name "survey.dap".
             If QueName <> "" Then
-                Dim queFileName As String = QueName.Substring(QueName.LastIndexOf("\") + 1)
+                Dim queFileName As String = IO.Path.ChangeExtension(QueName.Substring(QueName.LastIndexOf("\") + 1), ".dap")
                 SaveFileDialog1.InitialDirectory = QueName.Remove(QueName.LastIndexOf("\"), QueName.Length - QueName.LastIndexOf("\"))
                 SaveFileDialog1.FileName = queFileName
             End If
@@ -234,14 +233,14 @@ Partial Public Class formMain
 
                 Dim ChosenName As String = SaveFileDialog1.FileName.Replace("/", "\")
 
-                ' Any dot in the path without a ".dap" ending is refused, and DataName keeps its
-                ' old value. EndsWith is case-sensitive, so ".DAP" is refused too.
-                If (InStr(ChosenName, ".") <> 0) And ((ChosenName.EndsWith(".dap") = False)) Then
+                ' Any dot in the file name without a ".dap" ending, in any case, is refused, and
+                ' DataName keeps its old value.
+                If (InStr(Mid(ChosenName, InStrRev(ChosenName, "\") + 1), ".") <> 0) And ((ChosenName.EndsWith(".dap", StringComparison.OrdinalIgnoreCase) = False)) Then
                     MessageBox.Show("The Data File must in format .dap")
                 Else
                     DataName = ChosenName
                     ' A name with no dot gets ".dap" added, so "run1" becomes "run1.dap".
-                    If DataName.EndsWith(".dap") = False Then
+                    If DataName.EndsWith(".dap", StringComparison.OrdinalIgnoreCase) = False Then
                         DataName = DataName & ".dap"
                     End If
 

@@ -38,7 +38,7 @@ Public Class LogicTests
             "    <StudyName>Logic</StudyName>" & vbLf & "    <DataLength>" & (questions.Length * 5 + 5) & "</DataLength>" & vbLf &
             "    <RecordDate>0</RecordDate>" & vbLf & "    <AnswerDig>4</AnswerDig>" & vbLf & "    <AutoNext>0</AutoNext>" & vbLf &
             "    <QuestionSize>9</QuestionSize>" & vbLf & "    <AnswerSize>9</AnswerSize>" & vbLf & "  </FileInfo>" & vbLf
-        ' The program keeps its question files open, so each interview gets files of its own.
+        ' Each interview gets files of its own.
         Dim name = "logic" & Guid.NewGuid().ToString("N")
         Save(name & "Qin.xml", "<?xml version=""1.0""?>", "<LogicFile>", String.Concat(logic), "</LogicFile>")
         StartInterview(Save(name & ".xml", header & String.Join(vbLf, questions) & vbLf & "</Questionnaire>"), Save(name & ".dap"))
@@ -60,6 +60,8 @@ Public Class LogicTests
         SubQCheckBox(1, 2).Checked = True
         NextPage()
         Assert.Equal(4, ShowNo(ShowNoIndex))
+        Using New FileStream(FileQinName, FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+        End Using
     End Sub
 
     <Fact>
@@ -75,6 +77,11 @@ Public Class LogicTests
         AnswerText(2).Text = "2"
         NextPage()
         Assert.Equal(4, ShowNo(ShowNoIndex))
+        evaluate("10-3")
+        For i = 1 To 4
+            evaluate("5")
+        Next
+        Assert.Equal(7.0, evaluate("10-3"))
     End Sub
 
     <Fact>
@@ -134,15 +141,22 @@ Public Class LogicTests
 
     <Fact>
     Public Sub CarryForwardTakesTheChosenOrUnchosenOptions()
-        Start({Choice(1, 4, "Q1", 3, "a", "b", "c", "none"), Choice(2, 4, "Q2", 3, "a", "b", "c", "none"), Choice(3, 4, "Q3", 3, "a", "b", "c", "none")},
-              Logic(2, 1, 10, "R1", "1", "R2", "1", "v2", "N"), Logic(3, 2, 10, "R1", "1", "R2", "1", "v2", "Y"))
+        Start({Choice(1, 4, "Q1", 3, "a", "b", "c", "none"), Choice(2, 4, "Q2", 3, "a", "b", "c", "none"), Choice(3, 4, "Q3", 3, "a", "b", "c", "none"),
+               Choice(4, 4, "Q4", 3, "a", "b", "c", "none", "dk"), Choice(5, 4, "Q5", 3, "a", "b", "c", "none", "dk", "na")},
+              Logic(2, 1, 10, "R1", "1", "R2", "1", "v2", "N"), Logic(3, 2, 10, "R1", "1", "R2", "1", "v2", "Y"),
+              Logic(4, 3, 10, "R1", "1", "R2", "2", "v2", "N"), Logic(5, 4, 10, "R1", "1", "R2", "2", "v2", "N"))
         SubQCheckBox(1, 1).Checked = True
         SubQCheckBox(1, 3).Checked = True
+        SubQCheckBox(1, 4).Checked = True
         NextPage()
         Assert.Equal({"a", "c", "none"}, Texts(2))
         Assert.Equal("c", Page().Panel.Controls.OfType(Of CheckBox)().ElementAt(1).Text)
         NextPage()
         Assert.Equal({"b", "none"}, Texts(3))
+        NextPage()
+        Assert.Equal({"a", "c", "none", "dk"}, Texts(4))
+        NextPage()
+        Assert.Equal({"a", "c", "none", "dk", "na"}, Texts(5))
     End Sub
 
     <Fact>
@@ -202,6 +216,10 @@ Public Class LogicTests
     Public Sub ATotalPartSumsTheOthersAndMustMeetItsTarget()
         Start({Field(1, 5, "Q1", "x", "y", "total"), Choice(2, 8, "Q2", 0)}, Logic(1, 1, 8, "R1", "10", "v1", "1", "v2", "Y"))
         Assert.True(Question(1).TotalInLast)
+        FileInfo.AutoNext = True
+        Run(Sub() SubQAnswerText(1, 1).Text = "10")
+        Assert.True(SubQAnswerText(1, 2).Focused)
+        FileInfo.AutoNext = False
         Run(Sub() SubQAnswerText(1, 1).Text = "3")
         Run(Sub() SubQAnswerText(1, 2).Text = "4")
         Assert.Equal("7", SubQAnswerText(1, 3).Text)
@@ -266,5 +284,17 @@ Public Class LogicTests
         SubQRadioBtn(1, 1).Checked = True
         NextPage()
         Assert.True(FormF.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub ARandomBlockAtTheFirstQuestionStartsOnItsFirstShuffledQuestion()
+        Dim shown As New List(Of String)
+        For i = 1 To 4
+            Start(Enumerable.Range(1, 4).Select(Function(q) Choice(q, 8, "Q" & q, 0)).ToArray(), Logic(1, 1, 6, "R1", "3", "R2", "1", "v2", "N"))
+            shown.Add(ShowNo(ShowNoIndex) & ":" & Page().QuestionLabel.Text)
+            CloseAll()
+        Next
+        Assert.All(shown, Sub(s) Assert.Matches("^(\d):Q\1$", s))
+        Assert.Contains(shown, Function(s) Not s.StartsWith("1:"))
     End Sub
 End Class

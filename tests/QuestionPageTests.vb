@@ -33,9 +33,9 @@ Public Class QuestionPageTests
         AGCRadioBtn(3, 1, 1).Checked = True
         AGCRadioBtn(3, 2, 3).Checked = True
         NextPage()
-        AnswerText(4).Text = "45"
+        AnswerText(4).Text = "045"
         NextPage()
-        SubQAnswerText(5, 1).Text = "3"
+        SubQAnswerText(5, 1).Text = "03"
         SubQAnswerText(5, 2).Text = "2"
         NextPage()
         AnswerText(6).Text = "a" & vbLf & "b"
@@ -47,6 +47,8 @@ Public Class QuestionPageTests
         Assert.Equal("00011" & "13 " & "13" & " 45" & " 3 2" & "a b".PadRight(20) & "T1  ", record.Substring(0, 41))
         Assert.Matches("^ \d\d/\d\d/\d\d  ?\d\d?:\d\d +\d+ *\d+$", record.Substring(41))
         Assert.Equal(62, record.Length)
+        Using New FileStream(name & ".xml", FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+        End Using
         Assert.Equal(1, ShowNo(ShowNoIndex))
         Assert.StartsWith("0002 ", DataString(DataNo))
         Assert.True(Page().Visible)
@@ -131,6 +133,40 @@ Public Class QuestionPageTests
     End Sub
 
     <Fact>
+    Public Sub AGridAnswerChangedOnReturnMarksTheQuestionChanged()
+        Dim name = Sample("regrid")
+        StartInterview(name & ".xml", name & ".dap")
+        SubQRadioBtn(1, 1).Checked = True
+        NextPage()
+        SubQCheckBox(2, 1).Checked = True
+        NextPage()
+        AGCRadioBtn(3, 1, 1).Checked = True
+        AGCRadioBtn(3, 2, 3).Checked = True
+        NextPage()
+        Press(Page().mnuP)
+        Press(Page().mnuP)
+        NextPage()
+        Assert.NotEqual(999.99, Question(2).QuestionChanged)
+        AGCRadioBtn(3, 2, 2).Checked = True
+        NextPage()
+        Assert.Equal(999.99, Question(3).QuestionChanged)
+        Assert.Equal(4, ShowNo(ShowNoIndex))
+        Assert.Equal({"You do not have a PDA Station license.  Entering Evaluation Mode."}, Messages)
+    End Sub
+
+    <Fact>
+    Public Sub ATextAnswerBoxHasALineForEachLineOfItsText()
+        Dim name = Sample("longtext", "<NumberOfDigits>20</NumberOfDigits>", "<NumberOfDigits>60</NumberOfDigits>")
+        StartInterview(name & ".xml", name & ".dap")
+        Page()
+        ShowNo(ShowNoIndex) = 5
+        Run(Sub() FindNext(False))
+        Assert.Equal(6, ShowNo(ShowNoIndex))
+        Page()
+        Assert.Equal(AFontHeight * CInt(Math.Ceiling(60 / ACharPerLine)), AnswerText(6).Height)
+    End Sub
+
+    <Fact>
     Public Sub AQuestionLabelIsTallEnoughForItsWrappedText()
         Dim name = Sample("wrap", "Which of these do you use to get to work? Choose up to three.", "Which drinks do you like? Up to three.")
         StartInterview(name & ".xml", name & ".dap")
@@ -183,6 +219,11 @@ Public Class QuestionPageTests
         Assert.True(FormF.Visible)
         Press(FormF.btnContinue)
         Assert.StartsWith("00012 ", File.ReadAllText(name & ".dap"))
+        SubQRadioBtn(1, 2).Checked = True
+        NextPage()
+        Press(Page().mnuAbandonQ)
+        Press(FormF.btnContinue)
+        Assert.Equal("0002", DataString(DataNo).TrimEnd())
         FormStart = New formMain
         SubQRadioBtn(1, 3).Checked = True
         NextPage()
@@ -194,6 +235,21 @@ Public Class QuestionPageTests
     End Sub
 
     <Fact>
+    Public Sub ARecordIsSavedUnderADottedShortDate()
+        Dim name = Sample("dotted")
+        StartInterview(name & ".xml", name & ".dap")
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Press(Page().mnuFinishQ)
+            Press(FormF.btnContinue)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+        Assert.Equal(Today.ToString("dd/MM/yy", Globalization.CultureInfo.InvariantCulture), File.ReadAllText(name & ".dap").Substring(42, 8))
+    End Sub
+
+    <Fact>
     Public Sub ChangeToOtherFilesSavesTheRecordAndReturnsToTheStartScreen()
         Dim name = Sample("change")
         StartInterview(name & ".xml", name & ".dap")
@@ -202,6 +258,7 @@ Public Class QuestionPageTests
         Press(FormF.btnChange)
         Assert.True(FormStart.Visible)
         Assert.StartsWith("0001 ", File.ReadAllText(name & ".dap"))
+        Assert.Matches(" \d\d/\d\d/\d\d  ?\d\d?:\d\d +0 +0$", File.ReadAllText(name & ".dap").TrimEnd())
     End Sub
 
     <Fact>

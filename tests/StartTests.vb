@@ -128,5 +128,13 @@ Public Class StartTests
         StartInterview(Folder & "absent.xml", Folder & "absent.dap")
         Assert.Matches("^Error ReadFileInfo: .+ \S+ \S+", File.ReadAllLines(Folder & "TSSPDAERROR.txt")(0))
         Assert.Equal({"Error Reading the File Infomation. Check or recreate the Question File in The Survey System and start this program again."}, Messages)
+        File.Delete(Folder & "TSSPDAERROR.txt")
+        Directory.CreateDirectory(Folder & "TSSPDAERROR.txt")
+        Try
+            Run(Sub() Msg("Unwritable", False, True))
+        Finally
+            Directory.Delete(Folder & "TSSPDAERROR.txt")
+        End Try
+        Assert.StartsWith("Error writing error log ", Messages.Last())
     End Sub
 End Class
