@@ -93,8 +93,11 @@ Public Class StartTests
         QueName = name & ".xml"
         DataName = name & ".dap"
         InterviewerID = "S1"
+        QueReady = True
+        DataReady = True
         FormStart = New formMain
         FormStart.Show()
+        Assert.True(FormStart.btnStart.Visible)
         Press(FormStart.btnStart)
         Assert.Equal({QueName, DataName}, File.ReadAllLines(Folder & "TSSPDACFG.txt"))
         Assert.True(Page().Visible)
