@@ -66,9 +66,9 @@ Module GlobalPDATSS
     Public QueName As String = ""
     Public DataName As String = ""
     Public RandomBegin As Boolean = False
-    Public QFontHeight As Integer = 20  'variant version 18'
-    Public AFontHeight As Integer = 20  'variant version 18'
-    Public Font7Height As Integer = 12    'variant version 18'
+    Public QFontHeight As Integer = 20
+    Public AFontHeight As Integer = 20
+    Public Font7Height As Integer = 12
     Public ACharPerLine As Integer = 41
     Public Font7PerLine As Integer = 50
 
@@ -88,7 +88,7 @@ Module GlobalPDATSS
     'if the coming one is higher, then the column could be updated to the current one'
 
 
-    Sub Main() 'variant version 18'
+    Sub Main()
         ' One reader is reused for every file opened below, so the Catch can close whichever one
         ' was left open.
         Dim sr As StreamReader = Nothing
@@ -376,7 +376,7 @@ Module GlobalPDATSS
                     LogicQuestion(1) = New ClassQuestionLogic
                     InterviewLogic.ReadLogic(1)
                 End If
-                QuestionOrig(1) = ReadXMLFile.ReadQuestion(QueName, 1) 'variant version 18
+                QuestionOrig(1) = ReadXMLFile.ReadQuestion(QueName, 1)
                 ' Question is a working copy. QuestionOrig stays untouched so a calculated
                 ' question can be reset from it.
                 Question(1) = MethoCollection.CloneQuestion(QuestionOrig(1))
@@ -531,7 +531,7 @@ Module GlobalPDATSS
                         End If
 
                         If QuestionOrig(ShowNo(ShowNoIndex)).QuestionText Is Nothing Then
-                            QuestionOrig(ShowNo(ShowNoIndex)) = ReadXMLFile.ReadQuestion(QueName, ShowNo(ShowNoIndex)) 'variant version 18
+                            QuestionOrig(ShowNo(ShowNoIndex)) = ReadXMLFile.ReadQuestion(QueName, ShowNo(ShowNoIndex))
                             Question(ShowNo(ShowNoIndex)) = MethoCollection.CloneQuestion(QuestionOrig(ShowNo(ShowNoIndex)))
                         End If
 
@@ -568,7 +568,7 @@ Module GlobalPDATSS
                                 End If
                         End Select
 
-                        If Question(ShowNo(ShowNoIndex)).QuestionChanged = 999.99 Or Question(ShowNo(ShowNoIndex)).QuestionChanged = -9999.99 Then 'variant version 18
+                        If Question(ShowNo(ShowNoIndex)).QuestionChanged = 999.99 Or Question(ShowNo(ShowNoIndex)).QuestionChanged = -9999.99 Then
                             'in each calculating question(include the calculations in the branch), after displaying the questions have been operated without any branch jump,
                             ' if back the calculating question again, the value will change back'
                             Question(ShowNo(ShowNoIndex)) = New ClassQuestion
@@ -602,12 +602,12 @@ Module GlobalPDATSS
 
 
                         If QuestionOrig(ShowNo(ShowNoIndex)).QuestionText Is Nothing Then
-                            QuestionOrig(ShowNo(ShowNoIndex)) = ReadXMLFile.ReadQuestion(QueName, ShowNo(ShowNoIndex)) 'variant version 18
+                            QuestionOrig(ShowNo(ShowNoIndex)) = ReadXMLFile.ReadQuestion(QueName, ShowNo(ShowNoIndex))
                             Question(ShowNo(ShowNoIndex)) = MethoCollection.CloneQuestion(QuestionOrig(ShowNo(ShowNoIndex)))
                         End If
 
 
-                        If Question(ShowNo(ShowNoIndex)).QuestionChanged = 999.99 Or Question(ShowNo(ShowNoIndex)).QuestionChanged = -9999.99 Then 'variant version 18
+                        If Question(ShowNo(ShowNoIndex)).QuestionChanged = 999.99 Or Question(ShowNo(ShowNoIndex)).QuestionChanged = -9999.99 Then
                             'in each calculating question(include the calculations in the branch), after displaying the questions have been operated without any branch jump,
                             ' if back the calculating question again, the value will change back'
                             Question(ShowNo(ShowNoIndex)) = New ClassQuestion
@@ -621,7 +621,7 @@ Module GlobalPDATSS
 
                         ' Such a question is skipped without validation. The recursive call reuses
                         ' the same ShowNo slot.
-                        If Question(ShowNo(ShowNoIndex)).NoOnlyPreviousAnswer And Question(ShowNo(ShowNoIndex)).QuestionChanged = -9999.99 Then 'variant version 18
+                        If Question(ShowNo(ShowNoIndex)).NoOnlyPreviousAnswer And Question(ShowNo(ShowNoIndex)).QuestionChanged = -9999.99 Then
                             FindNext(False)
 
                         ElseIf ShowFlag(ShowNo(ShowNoIndex)) = PageStatus.Exist Then
@@ -629,7 +629,7 @@ Module GlobalPDATSS
                             ' An existing page is reused through FindQue unless it is marked
                             ' -9999.99 or CalCheck is set. In those cases it is rebuilt through
                             ' NextQue.
-                            If Question(ShowNo(ShowNoIndex)).QuestionChanged <> -9999.99 And Question(ShowNo(ShowNoIndex)).CalCheck = False Then 'variant version 18
+                            If Question(ShowNo(ShowNoIndex)).QuestionChanged <> -9999.99 And Question(ShowNo(ShowNoIndex)).CalCheck = False Then
                                 QuesDisplay.FindQue(ShowNo(ShowNoIndex))
                             Else
                                 QuesDisplay.NextQue(ShowNo(ShowNoIndex))
@@ -754,15 +754,15 @@ Module GlobalPDATSS
 
                 Mid(DataString(DataNo), FileInfo.DataLength - 19, 8) = Mtoday
 
-                Dim Mnameday2 As String 'variant version 18'
+                Dim Mnameday2 As String
                 Mnameday2 = timeFinish.ToString("t")
 
                 ' A two-digit hour starts one column earlier, so the colon always lands at
                 ' DataLength - 8. Only 5 characters are copied, so any AM/PM suffix is dropped.
                 If Mnameday2.IndexOf(":") = 2 Then
-                    Mid(DataString(DataNo), FileInfo.DataLength - 9 - 1, 5) = Mnameday2 'variant version 18'
+                    Mid(DataString(DataNo), FileInfo.DataLength - 9 - 1, 5) = Mnameday2
                 Else
-                    Mid(DataString(DataNo), FileInfo.DataLength - 9, 5) = Mnameday2 'variant version 18'
+                    Mid(DataString(DataNo), FileInfo.DataLength - 9, 5) = Mnameday2
                 End If
 
                 ' Duration is split into minutes and seconds: 754 seconds is stored as 12 and 34.
