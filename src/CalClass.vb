@@ -7,6 +7,6 @@ Public Class CalClass
         MultiQAsingleOrMResponses = 3
         MultiQResponses = 4
         MultiQSMResponses = 5
-        NumericQuestion = 7
+        TextQuestion = 7
     End Enum
 End Class

@@ -83,10 +83,7 @@ Public Class FormFinish
         s = CreateProcess("peghelp.exe", "The Survey System PDA.htm#Getting_Started", IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, ss, pi)
     End Sub
 
-    ''' <summary>
-    ''' Despite its name this handles the About item and opens the Contacting_Us section.
-    ''' </summary>
-    Private Sub mnumnuContact_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuAbout.Click
+    Private Sub mnuAbout_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuAbout.Click
         Dim s As Integer
         Dim ss() As Byte = New Byte(128) {}
         Dim pi As New ProcessInfo

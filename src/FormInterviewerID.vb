@@ -29,7 +29,7 @@ Public Class FormInterviewerID
         End Try
     End Sub
 
-    Private Sub lblID_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtID.LostFocus
+    Private Sub txtID_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtID.LostFocus
         Try
             InputPanel1.Enabled = False
         Catch ex As Exception
@@ -96,7 +96,7 @@ Public Class FormInterviewerID
 
     End Sub
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FormInterviewerID_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Cursor.Current = Cursors.Default
         ' Without RecordDate the ID controls are hidden, and btnOK skips the ID check.
@@ -181,7 +181,7 @@ Public Class FormInterviewerID
 
     End Sub
 
-    Private Sub mnumnuContact_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuAbout.Click
+    Private Sub mnuAbout_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuAbout.Click
         Dim si As Byte() = New Byte(128) {}
         Dim pi As New ProcessInfo()
         CreateProcess("peghelp.exe", "The Survey System PDA.htm#Contacting_Us", _

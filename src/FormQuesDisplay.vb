@@ -32,7 +32,7 @@ Public Class FormQuesDisplay
 
     Private LaidOut As Boolean
 
-    Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FormQuesDisplay_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
     End Sub
     ''' <summary>
@@ -618,7 +618,7 @@ Public Class FormQuesDisplay
         End Try
     End Sub
 
-    Public Sub mnumnuAbandonQ_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuAbandonQ.Click
+    Public Sub mnuAbandonQ_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuAbandonQ.Click
 
         Try
             SurveyFinish = True
@@ -665,7 +665,7 @@ Public Class FormQuesDisplay
 
     End Sub
 
-    Private Sub mnumnuContact_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuAbout.Click
+    Private Sub mnuAbout_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuAbout.Click
 
         Dim msg2 As Byte()
         Dim pInfo As New ProcessInfo

@@ -562,7 +562,7 @@ Module GlobalPDATSS
                                         Next
                                     End If
                                 End If
-                            Case QuestionKind.NumericQuestion
+                            Case QuestionKind.TextQuestion
                                 If Question(ShowNo(ShowNoIndex)).StartColumn < CurrentHighestCol Then
                                     Answer(ShowNo(ShowNoIndex), 1) = Mid(DataString(DataNo), Question(ShowNo(ShowNoIndex)).StartColumn, Question(ShowNo(ShowNoIndex)).NumberOfDigits)
                                 End If

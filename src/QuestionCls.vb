@@ -120,5 +120,5 @@ Public Class ProcessInfo
     Public hProcess As IntPtr
     Public hThread As IntPtr
     Public ProcessID As IntPtr
-    Public TreadID As IntPtr
+    Public ThreadID As IntPtr
 End Class

@@ -297,7 +297,7 @@ Partial Public Class formMain
         CreateProcess("peghelp.exe", "The Survey System PDA.htm#Getting_Started", IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, saPtr, pinfo)
     End Sub
 
-    Private Sub mnumnuContact_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuAbout.Click
+    Private Sub mnuAbout_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuAbout.Click
         Dim pinfo As New ProcessInfo()
         Dim saPtr(128) As Byte
 
