@@ -81,10 +81,10 @@ Module CheckAnswer
                     ' lengthens the record. The field is NumberOfDigits * NumberOfResponses wide.
                     ' For example, with 2 digits and 3 responses, choices 1 and 12 give ", 1,12",
                     ' which becomes " 112" and is padded to 6 characters.
-                    Mid(GlobalPDATSS.DataString(GlobalPDATSS.DataNo), GlobalPDATSS.Question(QuestionNo).StartColumn) = strSRBtnAnsModify & New String(" "c, (CInt(GlobalPDATSS.Question(QuestionNo).NumberOfDigits * GlobalPDATSS.Question(QuestionNo).NumberOfResponses)) - strSRBtnAnsModify.Length)
+                    Mid(GlobalPDATSS.DataString(GlobalPDATSS.DataNo), GlobalPDATSS.Question(QuestionNo).StartColumn) = strSRBtnAnsModify & New String(" "c, (GlobalPDATSS.Question(QuestionNo).NumberOfDigits * GlobalPDATSS.Question(QuestionNo).NumberOfResponses) - strSRBtnAnsModify.Length)
                     ' CurrentHighestCol holds the column just past the furthest field written. For
                     ' example, StartColumn 10 with a 6-wide field gives 16.
-                    If CInt(GlobalPDATSS.Question(QuestionNo).StartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfResponses * GlobalPDATSS.Question(QuestionNo).NumberOfDigits) > GlobalPDATSS.CurrentHighestCol Then GlobalPDATSS.CurrentHighestCol = GlobalPDATSS.Question(QuestionNo).StartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfResponses * GlobalPDATSS.Question(QuestionNo).NumberOfDigits
+                    If GlobalPDATSS.Question(QuestionNo).StartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfResponses * GlobalPDATSS.Question(QuestionNo).NumberOfDigits > GlobalPDATSS.CurrentHighestCol Then GlobalPDATSS.CurrentHighestCol = GlobalPDATSS.Question(QuestionNo).StartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfResponses * GlobalPDATSS.Question(QuestionNo).NumberOfDigits
 
                     ' Passing the last page sets SurveyFinish. Nothing in this function sets it
                     ' back to False.
@@ -152,8 +152,8 @@ Module CheckAnswer
                         Dim strSRBtnAnsModify As String = strSRBtnAns.Replace(",", "")
                         ' For example, with 2 digits and 1 response, a chosen value 3 is written
                         ' as " 3".
-                        Mid(GlobalPDATSS.DataString(GlobalPDATSS.DataNo), GlobalPDATSS.Question(QuestionNo).SubQuestion(i).SubStartColumn) = strSRBtnAnsModify & New String(" "c, (CInt(GlobalPDATSS.Question(QuestionNo).NumberOfDigits * GlobalPDATSS.Question(QuestionNo).NumberOfResponses)) - strSRBtnAnsModify.Length)
-                        If CInt(GlobalPDATSS.Question(QuestionNo).SubQuestion(i).SubStartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits) > GlobalPDATSS.CurrentHighestCol Then GlobalPDATSS.CurrentHighestCol = GlobalPDATSS.Question(QuestionNo).SubQuestion(i).SubStartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits
+                        Mid(GlobalPDATSS.DataString(GlobalPDATSS.DataNo), GlobalPDATSS.Question(QuestionNo).SubQuestion(i).SubStartColumn) = strSRBtnAnsModify & New String(" "c, (GlobalPDATSS.Question(QuestionNo).NumberOfDigits * GlobalPDATSS.Question(QuestionNo).NumberOfResponses) - strSRBtnAnsModify.Length)
+                        If GlobalPDATSS.Question(QuestionNo).SubQuestion(i).SubStartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits > GlobalPDATSS.CurrentHighestCol Then GlobalPDATSS.CurrentHighestCol = GlobalPDATSS.Question(QuestionNo).SubQuestion(i).SubStartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits
 
                     Next i
                     If QuestionNo = GlobalPDATSS.LastPage Then GlobalPDATSS.SurveyFinish = True
@@ -173,7 +173,7 @@ Module CheckAnswer
                             strAns = GlobalPDATSS.AnswerText(QuestionNo).Text
                             ' I need to make sure that the entire field is blank when there is no answer.
                             Mid(GlobalPDATSS.DataString(GlobalPDATSS.DataNo), GlobalPDATSS.Question(QuestionNo).SubQuestion(1).SubStartColumn) = New String(" "c, (GlobalPDATSS.Question(QuestionNo).NumberOfDigits))
-                            If CInt(GlobalPDATSS.Question(QuestionNo).SubQuestion(1).SubStartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits) > GlobalPDATSS.CurrentHighestCol Then GlobalPDATSS.CurrentHighestCol = GlobalPDATSS.Question(QuestionNo).SubQuestion(1).SubStartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits
+                            If GlobalPDATSS.Question(QuestionNo).SubQuestion(1).SubStartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits > GlobalPDATSS.CurrentHighestCol Then GlobalPDATSS.CurrentHighestCol = GlobalPDATSS.Question(QuestionNo).SubQuestion(1).SubStartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits
                             If QuestionNo = GlobalPDATSS.LastPage Then GlobalPDATSS.SurveyFinish = True
 
                         Else
@@ -202,7 +202,7 @@ Module CheckAnswer
                                 strSaveData = " " & strSaveData
                             Loop
                             Mid(GlobalPDATSS.DataString(GlobalPDATSS.DataNo), GlobalPDATSS.Question(QuestionNo).SubQuestion(1).SubStartColumn) = strSaveData
-                            If CInt(GlobalPDATSS.Question(QuestionNo).SubQuestion(1).SubStartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits) > GlobalPDATSS.CurrentHighestCol Then GlobalPDATSS.CurrentHighestCol = GlobalPDATSS.Question(QuestionNo).SubQuestion(1).SubStartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits
+                            If GlobalPDATSS.Question(QuestionNo).SubQuestion(1).SubStartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits > GlobalPDATSS.CurrentHighestCol Then GlobalPDATSS.CurrentHighestCol = GlobalPDATSS.Question(QuestionNo).SubQuestion(1).SubStartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits
 
                         End If
                         If Not MethoCollection.CompareAnswer(strAns, GlobalPDATSS.Answer(QuestionNo, 1)) Then
@@ -223,7 +223,7 @@ Module CheckAnswer
                         ' last one, counting the TotalInLast extras. For example, first start 20,
                         ' last start 29 and 3 digits give 12 spaces over columns 20 to 31.
                         Mid(GlobalPDATSS.DataString(GlobalPDATSS.DataNo), GlobalPDATSS.QuestionOrig(QuestionNo).SubQuestion(1).SubStartColumn) = New String(" "c, (GlobalPDATSS.QuestionOrig(QuestionNo).SubQuestion(iSubQ).SubStartColumn + GlobalPDATSS.QuestionOrig(QuestionNo).NumberOfDigits - GlobalPDATSS.QuestionOrig(QuestionNo).SubQuestion(1).SubStartColumn))
-                        If CInt(GlobalPDATSS.QuestionOrig(QuestionNo).SubQuestion(1).SubStartColumn + GlobalPDATSS.QuestionOrig(QuestionNo).NumberOfDigits) > GlobalPDATSS.CurrentHighestCol Then GlobalPDATSS.CurrentHighestCol = GlobalPDATSS.QuestionOrig(QuestionNo).SubQuestion(1).SubStartColumn + GlobalPDATSS.QuestionOrig(QuestionNo).NumberOfDigits
+                        If GlobalPDATSS.QuestionOrig(QuestionNo).SubQuestion(1).SubStartColumn + GlobalPDATSS.QuestionOrig(QuestionNo).NumberOfDigits > GlobalPDATSS.CurrentHighestCol Then GlobalPDATSS.CurrentHighestCol = GlobalPDATSS.QuestionOrig(QuestionNo).SubQuestion(1).SubStartColumn + GlobalPDATSS.QuestionOrig(QuestionNo).NumberOfDigits
                         For j = 1 To GlobalPDATSS.QuestionOrig(QuestionNo).NumberOfSubQuestions
                             If GlobalPDATSS.Answer(QuestionNo, j) IsNot Nothing Then GlobalPDATSS.Answer(QuestionNo, j) = ""
                         Next j
@@ -239,7 +239,7 @@ Module CheckAnswer
                                 End If
                                 Mid(GlobalPDATSS.DataString(GlobalPDATSS.DataNo), GlobalPDATSS.Question(QuestionNo).SubQuestion(i).SubStartColumn) = New String(" "c, (GlobalPDATSS.Question(QuestionNo).NumberOfDigits))
                                 strAns = GlobalPDATSS.SubQAnswerText(QuestionNo, i).Text
-                                If CInt(GlobalPDATSS.Question(QuestionNo).SubQuestion(i).SubStartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits) > GlobalPDATSS.CurrentHighestCol Then GlobalPDATSS.CurrentHighestCol = GlobalPDATSS.Question(QuestionNo).SubQuestion(i).SubStartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits
+                                If GlobalPDATSS.Question(QuestionNo).SubQuestion(i).SubStartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits > GlobalPDATSS.CurrentHighestCol Then GlobalPDATSS.CurrentHighestCol = GlobalPDATSS.Question(QuestionNo).SubQuestion(i).SubStartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits
                                 If QuestionNo = GlobalPDATSS.LastPage And i = GlobalPDATSS.Question(QuestionNo).NumberOfSubQuestions + CInt(GlobalPDATSS.Question(QuestionNo).TotalInLast) Then GlobalPDATSS.SurveyFinish = True
 
                             Else
@@ -267,7 +267,7 @@ Module CheckAnswer
                                 strSaveData = " " & strSaveData
                             Loop
                             Mid(GlobalPDATSS.DataString(GlobalPDATSS.DataNo), GlobalPDATSS.Question(QuestionNo).SubQuestion(i).SubStartColumn) = strSaveData
-                            If CInt(GlobalPDATSS.Question(QuestionNo).SubQuestion(i).SubStartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits) > GlobalPDATSS.CurrentHighestCol Then GlobalPDATSS.CurrentHighestCol = GlobalPDATSS.Question(QuestionNo).SubQuestion(i).SubStartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits
+                            If GlobalPDATSS.Question(QuestionNo).SubQuestion(i).SubStartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits > GlobalPDATSS.CurrentHighestCol Then GlobalPDATSS.CurrentHighestCol = GlobalPDATSS.Question(QuestionNo).SubQuestion(i).SubStartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits
                         Next i
                         If QuestionNo = GlobalPDATSS.LastPage Then GlobalPDATSS.SurveyFinish = True
                     End If
@@ -289,10 +289,10 @@ Module CheckAnswer
                         End If
                         ' Blanks the field and clears the stored answer when an optional text
                         ' answer is left empty.
-                        Mid(GlobalPDATSS.DataString(GlobalPDATSS.DataNo), GlobalPDATSS.Question(QuestionNo).StartColumn, CInt(GlobalPDATSS.Question(QuestionNo).NumberOfDigits)) = New String(" "c, (GlobalPDATSS.Question(QuestionNo).NumberOfDigits))
+                        Mid(GlobalPDATSS.DataString(GlobalPDATSS.DataNo), GlobalPDATSS.Question(QuestionNo).StartColumn, GlobalPDATSS.Question(QuestionNo).NumberOfDigits) = New String(" "c, (GlobalPDATSS.Question(QuestionNo).NumberOfDigits))
                         GlobalPDATSS.Answer(QuestionNo, 1) = ""
                         'Save data value modified here
-                        If CInt(GlobalPDATSS.Question(QuestionNo).StartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits) > GlobalPDATSS.CurrentHighestCol Then GlobalPDATSS.CurrentHighestCol = GlobalPDATSS.Question(QuestionNo).StartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits
+                        If GlobalPDATSS.Question(QuestionNo).StartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits > GlobalPDATSS.CurrentHighestCol Then GlobalPDATSS.CurrentHighestCol = GlobalPDATSS.Question(QuestionNo).StartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits
 
                     Else
                         'take out the existing \r\n char because when it's being read when InfoPATH,
@@ -301,9 +301,9 @@ Module CheckAnswer
                         strSaveData = strSaveData.Replace(Microsoft.VisualBasic.ChrW(13) & Microsoft.VisualBasic.ChrW(10), " ").Replace(Microsoft.VisualBasic.ChrW(10), " ")
                         'add spaces at the end of the string and end up with the the length that's equals to
                         'number of digit
-                        Mid(GlobalPDATSS.DataString(GlobalPDATSS.DataNo), GlobalPDATSS.Question(QuestionNo).StartColumn, CInt(GlobalPDATSS.Question(QuestionNo).NumberOfDigits)) = strSaveData & New String(" "c, GlobalPDATSS.Question(QuestionNo).NumberOfDigits - strSaveData.Length)
+                        Mid(GlobalPDATSS.DataString(GlobalPDATSS.DataNo), GlobalPDATSS.Question(QuestionNo).StartColumn, GlobalPDATSS.Question(QuestionNo).NumberOfDigits) = strSaveData & New String(" "c, GlobalPDATSS.Question(QuestionNo).NumberOfDigits - strSaveData.Length)
                         GlobalPDATSS.Answer(QuestionNo, 1) = strSaveData
-                        If CInt(GlobalPDATSS.Question(QuestionNo).StartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits) > GlobalPDATSS.CurrentHighestCol Then GlobalPDATSS.CurrentHighestCol = GlobalPDATSS.Question(QuestionNo).StartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits
+                        If GlobalPDATSS.Question(QuestionNo).StartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits > GlobalPDATSS.CurrentHighestCol Then GlobalPDATSS.CurrentHighestCol = GlobalPDATSS.Question(QuestionNo).StartColumn + GlobalPDATSS.Question(QuestionNo).NumberOfDigits
                         If QuestionNo = GlobalPDATSS.LastPage Then GlobalPDATSS.SurveyFinish = True
 
                     End If

@@ -372,13 +372,13 @@ Public Class FormQuesDisplay
                         End If
                     Next
                     SubQAnswerText(ShowNo(ShowNoIndex), Question(ShowNo(ShowNoIndex)).NumberOfSubQuestions).Text = CStr(TempD)
-                    CType(SubQAnswerText(ShowNo(ShowNoIndex), Question(ShowNo(ShowNoIndex)).NumberOfSubQuestions), System.Windows.Forms.TextBoxBase).ReadOnly = True
+                    SubQAnswerText(ShowNo(ShowNoIndex), Question(ShowNo(ShowNoIndex)).NumberOfSubQuestions).ReadOnly = True
                 End If
                 If FileInfo.AutoNext Then
                     If (Not IsNothing(SubQAnswerText(ShowNo(ShowNoIndex), Number))) Then
                         ' A box filled to MaxLength moves focus to the next box, except from
                         ' the last one.
-                        If SubQAnswerText(ShowNo(ShowNoIndex), Number).Text.Length() = CType(SubQAnswerText(ShowNo(ShowNoIndex), Number), System.Windows.Forms.TextBoxBase).MaxLength And Number < Question(ShowNo(ShowNoIndex)).NumberOfSubQuestions + CInt(Question(ShowNo(ShowNoIndex)).TotalInLast) Then
+                        If SubQAnswerText(ShowNo(ShowNoIndex), Number).Text.Length() = SubQAnswerText(ShowNo(ShowNoIndex), Number).MaxLength And Number < Question(ShowNo(ShowNoIndex)).NumberOfSubQuestions + CInt(Question(ShowNo(ShowNoIndex)).TotalInLast) Then
                             If Not IsNothing(SubQAnswerText(ShowNo(ShowNoIndex), Number + 1)) Then
                                 SubQAnswerText(ShowNo(ShowNoIndex), Number + 1).Focus()
                             End If
@@ -392,7 +392,7 @@ Public Class FormQuesDisplay
                         MaxSubQ = Question(ShowNo(ShowNoIndex)).NumberOfSubQuestions
                     End If
                     ' Filling the last editable box to MaxLength moves to the next question.
-                    If Number = MaxSubQ And SubQAnswerText(ShowNo(ShowNoIndex), Number).Text.Length() = CType(SubQAnswerText(ShowNo(ShowNoIndex), Number), System.Windows.Forms.TextBoxBase).MaxLength Then
+                    If Number = MaxSubQ And SubQAnswerText(ShowNo(ShowNoIndex), Number).Text.Length() = SubQAnswerText(ShowNo(ShowNoIndex), Number).MaxLength Then
                         FindNext(True)
                     End If
                 End If
@@ -419,7 +419,7 @@ Public Class FormQuesDisplay
                 End Try
                 If FileInfo.AutoNext Then
                     ' A single answer box advances as soon as its length reaches MaxLength.
-                    If AnswerText(ShowNo(ShowNoIndex)).Text.Length() = CType(AnswerText(ShowNo(ShowNoIndex)), System.Windows.Forms.TextBoxBase).MaxLength Then FindNext(True)
+                    If AnswerText(ShowNo(ShowNoIndex)).Text.Length() = AnswerText(ShowNo(ShowNoIndex)).MaxLength Then FindNext(True)
                 End If
             End If
         Catch ex As Exception
@@ -446,7 +446,7 @@ Public Class FormQuesDisplay
                     End If
                 Next
                 If Number <> 0 Then
-                    CType(SubQAnswerText(ShowNo(ShowNoIndex), Number), System.Windows.Forms.TextBoxBase).SelectAll()
+                    SubQAnswerText(ShowNo(ShowNoIndex), Number).SelectAll()
                     QuestionPage(ShowNo(ShowNoIndex)).Update()
                 End If
             End If
@@ -464,7 +464,7 @@ Public Class FormQuesDisplay
                 If Question(ShowNo(ShowNoIndex)).Kind = 5 Then
                     If Not IsNothing(AnswerText(ShowNo(ShowNoIndex))) Then
                         If AnswerText(ShowNo(ShowNoIndex)).Text.Trim <> "" Then
-                            CType(AnswerText(ShowNo(ShowNoIndex)), System.Windows.Forms.TextBoxBase).SelectAll()
+                            AnswerText(ShowNo(ShowNoIndex)).SelectAll()
                         End If
                     End If
                 End If

@@ -66,7 +66,7 @@ Module MethoCollection
             For Each label In labels
 
                 ' Each word is measured with its trailing space and widened by 1%.
-                labelWidth(i) = CDbl(e.Graphics.MeasureString(label + " ", font, PointF.Empty, withTrailingSpace).Width * 1.01)
+                labelWidth(i) = e.Graphics.MeasureString(label + " ", font, PointF.Empty, withTrailingSpace).Width * 1.01
                 i = i + 1
             Next
             LableLen = 0
@@ -819,7 +819,7 @@ Module MethoCollection
                             TermBlockR()
                             FinisTB()
                             If RtermD = 0 Then GoTo INVALID
-                            termD = CDbl(LtermD Mod RtermD)
+                            termD = LtermD Mod RtermD
                         End If
                         'The answer for this operation
                         term = LTrim(Str(termD))

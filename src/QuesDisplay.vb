@@ -231,11 +231,11 @@ Module QuesDisplay
                     ' With LargeChange 30, a VScrollBar can only reach Maximum - 30 + 1. Adding 30
                     ' lets the thumb reach PanelHeight - viewport + 1. For example, stored height
                     ' 300 and viewport 192 give Maximum 138 and a top reachable value of 109.
-                    CType(QuestionPage(questionNo).VScrollBar, VScrollBar).Maximum = Question(questionNo).PanelHeight - QuestionPage(questionNo).PanelB.Height + 30
-                    CType(QuestionPage(questionNo).VScrollBar, VScrollBar).Minimum = 0
-                    CType(QuestionPage(questionNo).VScrollBar, VScrollBar).LargeChange = 30
-                    CType(QuestionPage(questionNo).VScrollBar, VScrollBar).SmallChange = 10
-                    CType(QuestionPage(questionNo).VScrollBar, VScrollBar).Value = 0
+                    QuestionPage(questionNo).VScrollBar.Maximum = Question(questionNo).PanelHeight - QuestionPage(questionNo).PanelB.Height + 30
+                    QuestionPage(questionNo).VScrollBar.Minimum = 0
+                    QuestionPage(questionNo).VScrollBar.LargeChange = 30
+                    QuestionPage(questionNo).VScrollBar.SmallChange = 10
+                    QuestionPage(questionNo).VScrollBar.Value = 0
                     QuestionPage(questionNo).VScrollBar.Visible = True
                 End If
             Else
@@ -247,11 +247,11 @@ Module QuesDisplay
                     QuestionPage(questionNo).VScrollBar.Top = 0
                     QuestionPage(questionNo).VScrollBar.Left = 225
                     QuestionPage(questionNo).VScrollBar.Height = QuestionPage(questionNo).PanelB.Height
-                    CType(QuestionPage(questionNo).VScrollBar, VScrollBar).Maximum = Question(questionNo).PanelHeight - QuestionPage(questionNo).PanelB.Height + 30
-                    CType(QuestionPage(questionNo).VScrollBar, VScrollBar).Minimum = 0
-                    CType(QuestionPage(questionNo).VScrollBar, VScrollBar).LargeChange = 30
-                    CType(QuestionPage(questionNo).VScrollBar, VScrollBar).SmallChange = 10
-                    CType(QuestionPage(questionNo).VScrollBar, VScrollBar).Value = 0
+                    QuestionPage(questionNo).VScrollBar.Maximum = Question(questionNo).PanelHeight - QuestionPage(questionNo).PanelB.Height + 30
+                    QuestionPage(questionNo).VScrollBar.Minimum = 0
+                    QuestionPage(questionNo).VScrollBar.LargeChange = 30
+                    QuestionPage(questionNo).VScrollBar.SmallChange = 10
+                    QuestionPage(questionNo).VScrollBar.Value = 0
                     QuestionPage(questionNo).VScrollBar.Visible = True
                 End If
             End If
@@ -315,11 +315,11 @@ Module QuesDisplay
                     QuestionPage(QuestionNo).Panel.Top = 0
                     QuestionPage(QuestionNo).VScrollBar.Top = 0
                     QuestionPage(QuestionNo).VScrollBar.Left = 225
-                    CType(QuestionPage(QuestionNo).VScrollBar, VScrollBar).Maximum = Question(QuestionNo).PanelHeight - QuestionPage(QuestionNo).PanelB.Height + 30
-                    CType(QuestionPage(QuestionNo).VScrollBar, VScrollBar).Minimum = 0
-                    CType(QuestionPage(QuestionNo).VScrollBar, VScrollBar).LargeChange = 30
-                    CType(QuestionPage(QuestionNo).VScrollBar, VScrollBar).SmallChange = 10
-                    CType(QuestionPage(QuestionNo).VScrollBar, VScrollBar).Value = 0
+                    QuestionPage(QuestionNo).VScrollBar.Maximum = Question(QuestionNo).PanelHeight - QuestionPage(QuestionNo).PanelB.Height + 30
+                    QuestionPage(QuestionNo).VScrollBar.Minimum = 0
+                    QuestionPage(QuestionNo).VScrollBar.LargeChange = 30
+                    QuestionPage(QuestionNo).VScrollBar.SmallChange = 10
+                    QuestionPage(QuestionNo).VScrollBar.Value = 0
                     QuestionPage(QuestionNo).VScrollBar.Visible = True
                 Else
                     QuestionPage(QuestionNo).Panel.Top = 0
@@ -331,7 +331,7 @@ Module QuesDisplay
                 QuestionPage(QuestionNo).Panel.Top = 0
                 If QuestionPage(QuestionNo).VScrollBar.Visible = True Then
                     QuestionPage(QuestionNo).VScrollBar.Top = 0
-                    CType(QuestionPage(QuestionNo).VScrollBar, VScrollBar).Value = 0
+                    QuestionPage(QuestionNo).VScrollBar.Value = 0
                 End If
 
                 System.Windows.Forms.Cursor.Current = Cursors.Default
