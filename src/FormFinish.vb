@@ -61,33 +61,29 @@ Public Class FormFinish
     End Sub
 
     Private Sub mnuContents_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuContents.Click
-        Dim s As Integer
         ' New Byte(128) gives 129 bytes, since VB takes the upper bound, not the length.
         Dim ss() As Byte = New Byte(128) {}
         Dim pi As New ProcessInfo
         ' The help items differ only in the anchor after #.
-        s = CreateProcess("peghelp.exe", "The Survey System PDA.htm", IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, ss, pi)
+        CreateProcess("peghelp.exe", "The Survey System PDA.htm", IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, ss, pi)
     End Sub
 
     Private Sub mnuOverview_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuOverview.Click
-        Dim s As Integer
         Dim ss() As Byte = New Byte(128) {}
         Dim pi As New ProcessInfo
-        s = CreateProcess("peghelp.exe", "The Survey System PDA.htm#Overview", IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, ss, pi)
+        CreateProcess("peghelp.exe", "The Survey System PDA.htm#Overview", IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, ss, pi)
     End Sub
 
     Private Sub mnuGetStartClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuGetStart.Click
-        Dim s As Integer
         Dim ss() As Byte = New Byte(128) {}
         Dim pi As New ProcessInfo
-        s = CreateProcess("peghelp.exe", "The Survey System PDA.htm#Getting_Started", IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, ss, pi)
+        CreateProcess("peghelp.exe", "The Survey System PDA.htm#Getting_Started", IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, ss, pi)
     End Sub
 
     Private Sub mnuAbout_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuAbout.Click
-        Dim s As Integer
         Dim ss() As Byte = New Byte(128) {}
         Dim pi As New ProcessInfo
-        s = CreateProcess("peghelp.exe", "The Survey System PDA.htm#Contacting_Us", IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, ss, pi)
+        CreateProcess("peghelp.exe", "The Survey System PDA.htm#Contacting_Us", IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, ss, pi)
     End Sub
 
     Private Sub mnuSystem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSystem.Click

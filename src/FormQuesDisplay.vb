@@ -98,8 +98,6 @@ Public Class FormQuesDisplay
             If Temp <> "" Then
                 If FileInfo.NoQNumbers Then ' Insert the number at the beginning of every question
                     Temp = Question(ShowNo(ShowNoIndex)).ID.ToString.Trim + ": " + Temp
-                Else
-                    Temp = Temp
                 End If
             Else
                 ' An empty question text only warns; the page still draws with an empty label.
@@ -636,12 +634,11 @@ Public Class FormQuesDisplay
 
         Dim msg2 As Byte()
         Dim pInfo As New ProcessInfo
-        Dim ret As Integer
 
         ' The byte array and ProcessInfo are passed to CreateProcess; the return value is not
         ' checked.
         ReDim msg2(128)
-        ret = CreateProcess("peghelp.exe", "The Survey System PDA.htm", IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, msg2, pInfo)
+        CreateProcess("peghelp.exe", "The Survey System PDA.htm", IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, msg2, pInfo)
 
     End Sub
 
@@ -649,9 +646,8 @@ Public Class FormQuesDisplay
 
         Dim msg2 As Byte()
         Dim pInfo As New ProcessInfo
-        Dim ret As Integer
         ReDim msg2(128)
-        ret = CreateProcess("peghelp.exe", "The Survey System PDA.htm#Overview", IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, msg2, pInfo)
+        CreateProcess("peghelp.exe", "The Survey System PDA.htm#Overview", IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, msg2, pInfo)
 
     End Sub
 
@@ -659,9 +655,8 @@ Public Class FormQuesDisplay
 
         Dim msg2 As Byte()
         Dim pInfo As New ProcessInfo
-        Dim ret As Integer
         ReDim msg2(128)
-        ret = CreateProcess("peghelp.exe", "The Survey System PDA.htm#Getting_Started", IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, msg2, pInfo)
+        CreateProcess("peghelp.exe", "The Survey System PDA.htm#Getting_Started", IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, msg2, pInfo)
 
     End Sub
 
@@ -669,9 +664,8 @@ Public Class FormQuesDisplay
 
         Dim msg2 As Byte()
         Dim pInfo As New ProcessInfo
-        Dim ret As Integer
         ReDim msg2(128)
-        ret = CreateProcess("peghelp.exe", "The Survey System PDA.htm#Contacting_Us", IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, msg2, pInfo)
+        CreateProcess("peghelp.exe", "The Survey System PDA.htm#Contacting_Us", IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, msg2, pInfo)
 
     End Sub
 

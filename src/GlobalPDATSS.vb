@@ -183,17 +183,15 @@ Module GlobalPDATSS
                     FormStart.lblQue.Text = "Question: " + newque1
                 End If
                 QueReady = True
-                Dim sizeaa2 As Integer = QueName.LastIndexOf(".")
-                Dim newque2 As String = QueName.Remove(sizeaa2, QueName.Length - sizeaa2)
 
-                If Len(newque2) >= 30 Then
-                    FormStart.lblData.Text = "Data: " + newque2.Substring(0, 30) + "..."
+                If Len(newque1) >= 30 Then
+                    FormStart.lblData.Text = "Data: " + newque1.Substring(0, 30) + "..."
                 Else
-                    FormStart.lblData.Text = "Data: " + newque2
+                    FormStart.lblData.Text = "Data: " + newque1
                 End If
                 ' The data file sits next to the question file with its extension swapped, so "\sd
                 ' card\TSS\Poll.xml" gives "\sd card\TSS\Poll.dap".
-                DataName = newque2 + ".dap"
+                DataName = newque1 + ".dap"
                 DataReady = True
                 FormStart.ShowDialog()
             End If
@@ -571,7 +569,6 @@ Module GlobalPDATSS
                         If Question(ShowNo(ShowNoIndex)).QuestionChanged = 999.99 Or Question(ShowNo(ShowNoIndex)).QuestionChanged = -9999.99 Then
                             'in each calculating question(include the calculations in the branch), after displaying the questions have been operated without any branch jump,
                             ' if back the calculating question again, the value will change back'
-                            Question(ShowNo(ShowNoIndex)) = New ClassQuestion
                             Question(ShowNo(ShowNoIndex)) = MethoCollection.CloneQuestion(QuestionOrig(ShowNo(ShowNoIndex)))
                         End If
 
@@ -610,7 +607,6 @@ Module GlobalPDATSS
                         If Question(ShowNo(ShowNoIndex)).QuestionChanged = 999.99 Or Question(ShowNo(ShowNoIndex)).QuestionChanged = -9999.99 Then
                             'in each calculating question(include the calculations in the branch), after displaying the questions have been operated without any branch jump,
                             ' if back the calculating question again, the value will change back'
-                            Question(ShowNo(ShowNoIndex)) = New ClassQuestion
                             Question(ShowNo(ShowNoIndex)) = MethoCollection.CloneQuestion(QuestionOrig(ShowNo(ShowNoIndex)))
                         End If
 
