@@ -138,7 +138,7 @@ Module GlobalPDATSS
                 sr.Close()
             End If
 
-            Dim bna As Boolean = False
+            Dim queFound As Boolean = False
 
             ' An empty lock file gives Nothing from ReadLine, which compares equal to "", so it is
             ' reported as missing below.
@@ -147,51 +147,51 @@ Module GlobalPDATSS
                     ' The question file is looked up in the same folder order, and QueName becomes
                     ' the full path.
                     QueName = "\My Documents\TSS\" + QueName
-                    bna = True
+                    queFound = True
 
                 ElseIf File.Exists("\Storage Card\TSS\" & QueName) Then
                     QueName = "\Storage Card\TSS\" + QueName
-                    bna = True
+                    queFound = True
 
                 ElseIf File.Exists("\sg card\TSS\" & QueName) Then
                     QueName = "\sg card\TSS\" + QueName
-                    bna = True
+                    queFound = True
 
                 ElseIf File.Exists("\sd card\TSS\" & QueName) Then
                     QueName = "\sd card\TSS\" + QueName
-                    bna = True
+                    queFound = True
                 End If
             End If
 
             ' With auto-start and no question file, Main returns without showing the start form.
-            If AutoStart = True And bna = False Then
+            If AutoStart = True And queFound = False Then
                 Msg("The Survey System can not find the Question File: " + QueName + ". Please check your TSSPDALOK.txt.", True)
                 Exit Sub
 
-            ElseIf AutoStart = True And bna = True Then
+            ElseIf AutoStart = True And queFound = True Then
                 ' The name must contain a dot. Without one, LastIndexOf gives -1, Remove throws,
                 ' and the Catch below reports a startup error.
-                Dim sizeaa As Integer = QueName.LastIndexOf(".")
-                Dim newque1 As String = QueName.Remove(sizeaa, QueName.Length - sizeaa)
+                Dim PosAt As Integer = QueName.LastIndexOf(".")
+                Dim newque As String = QueName.Remove(PosAt, QueName.Length - PosAt)
 
                 ' Labels hold at most 30 characters of the name. A name of exactly 30 still gets
                 ' "..." added.
-                If Len(newque1) >= 30 Then
-                    FormStart.lblQue.Text = "Question: " + newque1.Substring(0, 30) + "..."
+                If Len(newque) >= 30 Then
+                    FormStart.lblQue.Text = "Question: " + newque.Substring(0, 30) + "..."
 
                 Else
-                    FormStart.lblQue.Text = "Question: " + newque1
+                    FormStart.lblQue.Text = "Question: " + newque
                 End If
                 QueReady = True
 
-                If Len(newque1) >= 30 Then
-                    FormStart.lblData.Text = "Data: " + newque1.Substring(0, 30) + "..."
+                If Len(newque) >= 30 Then
+                    FormStart.lblData.Text = "Data: " + newque.Substring(0, 30) + "..."
                 Else
-                    FormStart.lblData.Text = "Data: " + newque1
+                    FormStart.lblData.Text = "Data: " + newque
                 End If
                 ' The data file sits next to the question file with its extension swapped, so "\sd
                 ' card\TSS\Poll.xml" gives "\sd card\TSS\Poll.dap".
-                DataName = newque1 + ".dap"
+                DataName = newque + ".dap"
                 DataReady = True
                 FormStart.ShowDialog()
             End If
@@ -203,8 +203,8 @@ Module GlobalPDATSS
                     DataName = sr.ReadLine()
 
                     If QueName <> "" Then
-                        Dim size As Integer = QueName.LastIndexOf(".")
-                        Dim newque As String = QueName.Remove(size, QueName.Length - size)
+                        Dim PosAt As Integer = QueName.LastIndexOf(".")
+                        Dim newque As String = QueName.Remove(PosAt, QueName.Length - PosAt)
 
                         ' A path that no longer exists leaves its Ready flag False and its label
                         ' unchanged.
@@ -219,8 +219,8 @@ Module GlobalPDATSS
                     End If
 
                     If DataName <> "" Then
-                        Dim size2 As Integer = DataName.LastIndexOf(".")
-                        Dim newdata As String = DataName.Remove(size2, DataName.Length - size2)
+                        Dim PosAt As Integer = DataName.LastIndexOf(".")
+                        Dim newdata As String = DataName.Remove(PosAt, DataName.Length - PosAt)
 
                         If File.Exists(DataName) Then
 
@@ -750,15 +750,15 @@ Module GlobalPDATSS
 
                 Mid(DataString(DataNo), FileInfo.DataLength - 19, 8) = Mtoday
 
-                Dim Mnameday2 As String
-                Mnameday2 = timeFinish.ToString("t")
+                Dim Mtime As String
+                Mtime = timeFinish.ToString("t")
 
                 ' A two-digit hour starts one column earlier, so the colon always lands at
                 ' DataLength - 8. Only 5 characters are copied, so any AM/PM suffix is dropped.
-                If Mnameday2.IndexOf(":") = 2 Then
-                    Mid(DataString(DataNo), FileInfo.DataLength - 9 - 1, 5) = Mnameday2
+                If Mtime.IndexOf(":") = 2 Then
+                    Mid(DataString(DataNo), FileInfo.DataLength - 9 - 1, 5) = Mtime
                 Else
-                    Mid(DataString(DataNo), FileInfo.DataLength - 9, 5) = Mnameday2
+                    Mid(DataString(DataNo), FileInfo.DataLength - 9, 5) = Mtime
                 End If
 
                 ' Duration is split into minutes and seconds: 754 seconds is stored as 12 and 34.
