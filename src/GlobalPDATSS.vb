@@ -803,7 +803,7 @@ Module GlobalPDATSS
 
                     Msg("You have finished 200 questionnaires", True)
                     DataNo = 0
-                    ReDim DataString(200)
+                    ReDim DataString(MaxNoOfData)
                 End If
             End If
             ' Pages are closed whether or not the record was written.

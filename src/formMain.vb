@@ -72,9 +72,9 @@ Partial Public Class formMain
             Cursor.Current = Cursors.WaitCursor
             'if there is data before, set dataNo = 0
             DataNo = 0
-            ' Gives 201 empty slots, 0 to 200, and drops any answers left from an earlier
-            ' interview.
-            ReDim DataString(200)
+            ' Gives MaxNoOfData + 1 empty slots, 0 to MaxNoOfData, and drops any answers left from an
+            ' earlier interview.
+            ReDim DataString(MaxNoOfData)
             Dim SW As IO.StreamWriter
 
             ' The settings file is overwritten with two lines, the question path and then the data

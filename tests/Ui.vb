@@ -81,7 +81,7 @@ Module Ui
         DataName = data
         DataNo = 0
         InterviewerID = id
-        ReDim DataString(200)
+        ReDim DataString(MaxNoOfData)
         QuestionnaireStart = True
         Run(AddressOf StartQue)
     End Sub
