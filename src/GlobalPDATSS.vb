@@ -685,8 +685,7 @@ Module GlobalPDATSS
 
         Catch ex As Exception
 
-            Dim msgText As String = "Cannot connect. Data file will be saved in your PDA."
-            MessageBox.Show(msgText)
+            MessageBox.Show("Cannot connect. Data file will be saved in your PDA.")
             ' After one failed upload, Connect is False. Both paths still save the record locally
             ' with the same ChoiceInt.
             Connect = False

@@ -725,7 +725,6 @@ Module QuesDisplay
         Dim i As Integer
         Dim j As Integer
         Dim SubQFirstRow As Integer
-        Dim number As Integer
 
         Dim longestSubQA As Integer
         Dim SubQAtRow As Integer
@@ -756,7 +755,6 @@ Module QuesDisplay
                 colAGHeight(SubQNo) = colAGHeightS(SubQNo)
             Next SubQNo
         Else
-            number = Font7Height
             LabelWidth = 70
 
             For j = 1 To Question(ShowNo(ShowNoIndex)).NumberOfSubQuestions
@@ -764,7 +762,7 @@ Module QuesDisplay
                     ' Row height is Font7Height times the number of wrapped lines. For example, 40
                     ' characters with Font7PerLine 48 gives 40 * 240 / 70 / 48 = 2.86, which
                     ' rounds up to 3 lines.
-                    subQAGHeight(j) = number * System.Math.Ceiling(Len(Question(ShowNo(ShowNoIndex)).SubQuestion(j).SubQuestionText) * 240 / 70 / Font7PerLine)
+                    subQAGHeight(j) = Font7Height * System.Math.Ceiling(Len(Question(ShowNo(ShowNoIndex)).SubQuestion(j).SubQuestionText) * 240 / 70 / Font7PerLine)
                 Else
                     subQAGHeight(j) = Font7Height
                 End If
